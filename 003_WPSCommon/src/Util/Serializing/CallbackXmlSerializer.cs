@@ -1,0 +1,34 @@
+using System;
+using System.Xml.Serialization;
+
+namespace WPSCommon.Util.Serializing
+{
+    public class CallbackXmlSerializer : XmlSerializer
+    {
+
+        public CallbackXmlSerializer(Type type) : base(type) { }
+
+        public CallbackXmlSerializer(XmlTypeMapping xmlTypeMapping) : base(xmlTypeMapping) { }
+
+        public CallbackXmlSerializer(Type type, string defaultNamespace) : base(type, defaultNamespace) { }
+
+        public CallbackXmlSerializer(Type type, Type[] extraTypes) : base(type, extraTypes) { }
+
+        public CallbackXmlSerializer(Type type, XmlAttributeOverrides overrides) : base(type, overrides) { }
+
+        public CallbackXmlSerializer(Type type, XmlRootAttribute root) : base(type, root) { }
+
+        public CallbackXmlSerializer(Type type, XmlAttributeOverrides overrides, Type[] extraTypes, XmlRootAttribute root, string defaultNamespace) : base(type, overrides, extraTypes, root, defaultNamespace) { }
+
+        public CallbackXmlSerializer(Type type, XmlAttributeOverrides overrides, Type[] extraTypes, XmlRootAttribute root, string defaultNamespace, string location) : base(type, overrides, extraTypes, root, defaultNamespace, location) { }
+
+        protected override object Deserialize(XmlSerializationReader reader)
+        {
+            object o = base.Deserialize(reader);
+            IXmlDeserializationCallback callback = o as IXmlDeserializationCallback;
+            if (callback != null)
+                callback.OnXmlDeserialization(this);
+            return o;
+        }
+    }
+}

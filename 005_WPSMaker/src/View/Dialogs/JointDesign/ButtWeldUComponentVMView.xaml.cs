@@ -1,0 +1,33 @@
+using System.Windows;
+using System.Windows.Controls;
+using WPSMaker.ViewModel.JointDesignVMs;
+
+namespace WPSMaker.View.Dialogs.JointDesign
+{
+    /// <summary>
+    /// Interaction logic for ButtWeldUComponentVMView.xaml
+    /// </summary>
+    public partial class ButtWeldUComponentVMView : UserControl
+    {
+        public ButtWeldUComponentVMView()
+        {
+            InitializeComponent();
+        }
+
+        /// <summary>
+        /// Shrinks by 1.2: 120 becomes 100, and Plus brings it back, up to float rounding.
+        /// </summary>
+        private void ScaleFactorMinus_ButtonClick(object sender, RoutedEventArgs e)
+        {
+            // Throws unless DataContext is a UComponentVM.
+            var dataContext = (UComponentVM)DataContext;
+            dataContext.HorizontalLineLength /= 1.2f;
+        }
+
+        private void ScaleFactorPlus_ButtonClick(object sender, RoutedEventArgs e)
+        {
+            var dataContext = (UComponentVM)DataContext;
+            dataContext.HorizontalLineLength *= 1.2f;
+        }
+    }
+}

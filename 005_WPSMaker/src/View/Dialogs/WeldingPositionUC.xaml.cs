@@ -1,0 +1,18 @@
+using System.Windows.Controls;
+using WPSMaker.View.ViewModel.DialogViewModel;
+using WPSMaker.Util;
+using WPSMaker.View.ViewModel;
+
+namespace WPSMaker.View.Dialogs
+{
+    public partial class WeldingPositionUC : UserControl
+    {
+        /// <summary>
+        /// All behavior is defined in the XAML.
+        /// </summary>
+        public WeldingPositionUC()
+        {
+            InitializeComponent();
+        }
+    }
+}
