@@ -1,6 +1,8 @@
 using WPSCommon.DataEditor.ViewModel;
+using WPSCommon.Util.Localization;
 using System.ComponentModel;
 using System.Windows;
+using System.Windows.Controls;
 
 namespace WPSCommon.DataEditor
 {
@@ -36,6 +38,14 @@ namespace WPSCommon.DataEditor
         private void Window_Closing(object sender, CancelEventArgs e)
         {
             ((DataVM)DataContext).ClosingCmd.Execute(e);
+        }
+
+        /// <summary>
+        /// A column per property of the row view model, headed by the localized property name.
+        /// </summary>
+        private void DataGrid_AutoGeneratingColumn(object sender, DataGridAutoGeneratingColumnEventArgs e)
+        {
+            e.Column.Header = UILocalizer.Instance.LocalizeWithUIPrefix(e.PropertyName);
         }
     }
 }

@@ -16,6 +16,7 @@ namespace WPSCommon.Util
         public static string ComposeLine ( List<string> cells )
         {
             var line = new StringBuilder ();
+            var first = true;
 
             foreach ( var cell in cells )
             {
@@ -36,9 +37,10 @@ namespace WPSCommon.Util
                     cellString = cell;
                 }
 
-                if ( line.Length == 0 )
+                if ( first )
                 {
                     line.Append ( cellString );
+                    first = false;
                 }
                 else
                 {

@@ -79,7 +79,7 @@ namespace WPSCommon.Util
                 }
 
                 string invariantLanguageFilename = ResourceValues.Localization.DICT_PATH + lang + ".lang";
-                this.dictionary = Serializing.BinDeserialize<SortedDictionary<string, string>>(invariantLanguageFilename);
+                this.dictionary = Serializing.Serializing.BinDeserialize<SortedDictionary<string, string>>(invariantLanguageFilename);
                 this.Language = lang;
             }
             catch (UnauthorizedAccessException ex)

@@ -1,7 +1,6 @@
 using System;
 using System.Windows;
 using WPSMaker.Model;
-using WPSMaker.Util.Validator;
 namespace WPSMaker.Domain
 {
     /// <summary>

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Text;
 using WPSMaker.Model;
-using WPSMaker.Util.Validator;
 namespace WPSMaker.Domain
 {
     /// <summary>

@@ -1,5 +1,4 @@
 using System;
-using WPSMaker.Properties;
 using System.Xml.Serialization;
 using WPSMaker.Model;
 

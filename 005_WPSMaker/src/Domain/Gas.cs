@@ -1,6 +1,5 @@
 using WPSMaker.Model;
 using WPSMaker.Util;
-using WPSMaker.Util.Validator;
 namespace WPSMaker.Domain
 {
     /// <summary>

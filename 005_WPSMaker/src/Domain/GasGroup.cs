@@ -1,5 +1,4 @@
 using WPSMaker.Model;
-using WPSMaker.Util.Validator;
 namespace WPSMaker.Domain
 {
     /// <summary>

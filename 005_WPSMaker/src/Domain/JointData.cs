@@ -6,7 +6,6 @@ using System.Collections.ObjectModel;
 using WPSMaker.Logic;
 using WPSMaker.Util;
 using WPSMaker.Model;
-using WPSMaker.Domain.Exceptions;
 namespace WPSMaker.Domain
 {
     [Serializable()]

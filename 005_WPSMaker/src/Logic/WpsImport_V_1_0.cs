@@ -4,7 +4,6 @@ using System.Xml.Linq;
 using WPSMaker.Domain;
 using System.IO;
 using WPSMaker.Logic.Import.Util;
-using WPSMaker.Logic.Format.Validation.ValueObjectValidation;
 
 
 

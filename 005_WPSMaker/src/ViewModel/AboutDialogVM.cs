@@ -1,6 +1,5 @@
 using WPSCommon.Util;
 using WPSMaker.Domain;
-using WPSMaker.Domain.LayerMetadata;
 
 namespace WPSMaker.ViewModel
 {

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
-using WPSMaker.View.Tools;
 using WPSMaker.Util;
 using WPSMaker.Logic;
 using WPSMaker.Model;

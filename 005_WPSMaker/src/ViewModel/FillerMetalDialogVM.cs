@@ -6,7 +6,6 @@ using System.Windows.Input;
 using WPSCommon.Util;
 using WPSMaker.Domain;
 using WPSMaker.Util;
-using WPSMaker.ViewModel.ModelViews;
 
 namespace WPSMaker.ViewModel
 {

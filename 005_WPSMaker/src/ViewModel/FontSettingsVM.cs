@@ -1,10 +1,8 @@
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using WPSCommon.Util.Localization;
-using WPSMaker.Administration;
 using WPSMaker.Domain;
 using WPSMaker.Domain.Interface;
-using WPSMaker.Language;
 using WPSMaker.Util;
 
 namespace WPSMaker.ViewModel

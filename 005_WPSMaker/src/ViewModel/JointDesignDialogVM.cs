@@ -15,7 +15,6 @@ using WPSMaker.Util;
 using WPSMaker.View.Dialogs;
 using WPSMaker.View.Dialogs.JointDesign.CadEditor;
 using WPSMaker.ViewModel.JointDesignVMs;
-using WPSMaker.ViewModel.ModelViews;
 using WW.Cad.IO;
 using WW.Cad.Model;
 

@@ -4,16 +4,10 @@ using System.Collections.ObjectModel;
 using WPSMaker.Domain;
 using WPSMaker.View;
 using WPSMaker.Util;
-using WPSMaker.Domain.Sa;
-using WPSMaker.Domain.WD;
 using WPSCommon.Util;
 using WPSMaker.Domain.Interface;
 using WPSMaker.View.Editor;
-using WPSMaker.Data;
-using WPSMaker.Domain.WD.Util;
-using WPSMaker.Domain.Sa.Spec;
 using WPSMaker.Logic;
-using WPSMaker.Domain.WD.Spec;
 
 #endregion
 

@@ -6,7 +6,6 @@ using QlmLicenseLib;
 using WPSCommon.Util;
 using WPSCommon.Util.Localization;
 using WPSMaker.Model;
-using WPSMaker.Properties;
 using WPSMaker.View.Dialogs;
 using WPSMaker.ViewModel;
 using System.Text;

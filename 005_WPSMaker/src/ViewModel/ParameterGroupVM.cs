@@ -7,12 +7,6 @@ using WPSMaker.Util;
 using WPSCommon.Util;
 using WPSMaker.Domain.Interface;
 using WPSCommon.Util.Localization;
-using WPSMaker.Data;
-using WPSMaker.Domain.WD;
-using WPSMaker.Domain.WD.Util;
-using WPSMaker.Domain.Sa.Spec;
-using WPSMaker.Domain.WD.Spec;
-using WPSMaker.Domain.Sa;
 
 #endregion
 

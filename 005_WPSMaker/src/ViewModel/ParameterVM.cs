@@ -5,19 +5,12 @@ using System.Linq;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Windows;
-using WPSMaker.Transform;
 using WPSMaker.Domain;
 using WPSMaker.Util;
 using WPSCommon.Util;
 using WPSMaker.Domain.Interface;
 using WPSMaker.View.Editor;
 using WPSCommon.Util.Localization;
-using WPSMaker.Domain.WD;
-using WPSMaker.Domain.WD.Util;
-using WPSMaker.Domain.WD.Spec;
-using WPSMaker.Domain.Sa.Spec;
-using WPSMaker.Domain.Sa;
-using WPSMaker.Domain.Sa.Util;
 
 #endregion
 

@@ -6,10 +6,6 @@ using WPSMaker.Domain;
 using WPSMaker.Util;
 using WPSCommon.Util;
 using WPSMaker.Domain.Interface;
-using WPSMaker.Domain.WD;
-using WPSMaker.Domain.WD.Util;
-using WPSMaker.Domain.Sa.Spec;
-using WPSMaker.Domain.Sa;
 
 #endregion
 

@@ -11,7 +11,6 @@ using WPSCommon.Util.Localization;
 using WPSCommon.View.Dialogs;
 using WPSMaker.Domain;
 using WPSMaker.Domain.Interface;
-using WPSMaker.Language;
 using WPSMaker.View;
 using WPSMaker.ViewModel.JointDesignVMs;
 using WW.Cad.IO;

@@ -8,7 +8,6 @@ using WPSMaker.Domain.Interface;
 using WPSMaker.Model;
 using WPSMaker.View.Dialogs;
 using System.Windows;
-using WPSCommon.Util.Save;
 
 namespace WPSMaker.ViewModel
 {

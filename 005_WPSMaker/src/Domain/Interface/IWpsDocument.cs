@@ -1,4 +1,3 @@
-using WPSMaker.Domain.Management;
 
 namespace WPSMaker.Domain.Interface {
 	/// <summary>

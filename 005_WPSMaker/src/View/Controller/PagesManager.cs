@@ -13,8 +13,6 @@ using System.Windows.Xps.Packaging;
 using System.Windows.Media;
 using PdfSharp.Xps;
 
-using WPSCommon.DataAccess.DomainClasses;
-using WPSCommon.Enums;
 using WPSCommon.Util;
 using WPSMaker.Domain;
 using WPSMaker.Domain.Interface;
@@ -22,7 +20,6 @@ using WPSMaker.View.Controller.TableManager;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.ViewModel.JointDesignVMs;
-using WPSMaker.ViewModel.Constants.HeatTreatment;
 
 namespace WPSMaker.View.Controller
 {

@@ -8,8 +8,6 @@ using WPSMaker.Domain;
 using WPSMaker.View.Controller.TableManager;
 using WPSMaker.ViewModel;
 using WPSMaker.View.Styling.StyleInstruction;
-using WPSCommon.Util.Logging;
-using WPSCommon.Enums;
 using WPSCommon.Util;
 
 namespace WPSMaker.View.Controller

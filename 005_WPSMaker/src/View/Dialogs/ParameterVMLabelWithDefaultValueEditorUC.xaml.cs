@@ -2,7 +2,7 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 
-using WPSMaker.View.ViewModel;
+using WPSMaker.ViewModel;
 namespace WPSMaker.View.Dialogs
 {
     /// <summary>

@@ -1,6 +1,6 @@
 using System.Windows;
 using System.Windows.Controls;
-using WPSMaker.View.ViewModel;
+using WPSMaker.ViewModel;
 
 namespace WPSMaker.View.Dialogs
 {

@@ -1,7 +1,6 @@
 using System.Windows.Controls;
-using WPSMaker.View.ViewModel.DialogViewModel;
 using WPSMaker.Util;
-using WPSMaker.View.ViewModel;
+using WPSMaker.ViewModel;
 
 namespace WPSMaker.View.Dialogs
 {

@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Controls;
 using System.Windows;
-using WPSMaker.View.ViewModel.JointDesignVMs;
+using WPSMaker.ViewModel.JointDesignVMs;
 
 namespace WPSMaker.View.TemplateSelector
 {

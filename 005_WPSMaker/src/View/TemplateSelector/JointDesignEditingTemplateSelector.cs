@@ -1,6 +1,6 @@
 using System.Windows.Controls;
 using System.Windows;
-using WPSMaker.View.ViewModel.JointDesignVMs;
+using WPSMaker.ViewModel.JointDesignVMs;
 
 namespace WPSMaker.View.TemplateSelector
 {

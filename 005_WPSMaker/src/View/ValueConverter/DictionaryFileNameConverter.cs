@@ -2,7 +2,7 @@ using System;
 using System.Windows;
 using System.Windows.Data;
 using WPSCommon.Util;
-using WPSMaker.View.ViewModel.JointDesignVMs;
+using WPSCommon.Util.Localization;
 using System.IO;
 
 namespace WPSMaker.View.ValueConverter
@@ -15,7 +15,7 @@ namespace WPSMaker.View.ValueConverter
             // example "C:\dict\Steel.xml" gives the key "Steel". A value that is not a string
             // throws InvalidCastException.
             string name = (string)value;
-            return LocalizationManager.Instance.Localize(Path.GetFileNameWithoutExtension(name));
+            return UILocalizer.Instance.Localize(Path.GetFileNameWithoutExtension(name));
         }
 
         public object ConvertBack(object value, Type targetType, object parameter, System.Globalization.CultureInfo culture)

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
 using WPSMaker.Domain.JointDesign.Component;
-using WPSMaker.Domain.JointDesign.Configurator;
 using WPSMaker.Domain.JointDesign.Design;
 using WPSMaker.View.Dialogs;
 

@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using WPSCommon.Util;
 using WPSMaker.Domain.JointDesign.Component;
-using WPSMaker.Domain.JointDesign.Configurator;
 using WPSMaker.Domain.JointDesign.Design;
 using WPSMaker.View.Dialogs;
 

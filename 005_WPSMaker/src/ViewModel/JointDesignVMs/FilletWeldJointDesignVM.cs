@@ -4,7 +4,6 @@ using System.Linq;
 using System.Windows.Input;
 using WPSCommon.Util;
 using WPSMaker.Domain.JointDesign.Component;
-using WPSMaker.Domain.JointDesign.Configurator;
 using WPSMaker.Domain.JointDesign.Design;
 using WPSMaker.View.Dialogs;
 

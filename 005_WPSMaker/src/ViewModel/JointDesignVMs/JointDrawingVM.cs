@@ -8,7 +8,6 @@ namespace WPSMaker.ViewModel.JointDesignVMs
     using WPSCommon.Util;
     using WW.Cad.Model;
     using System.Drawing;
-    using WPSMaker.ViewModel.Translation;
     using System.Windows;
 
 

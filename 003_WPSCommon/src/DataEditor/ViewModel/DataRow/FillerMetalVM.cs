@@ -1,6 +1,4 @@
-using WPSCommon.Services;
 using WPSCommon.Util;
-using WPSCommon.Xml;
 
 namespace WPSCommon.DataEditor.ViewModel.DataRow
 {

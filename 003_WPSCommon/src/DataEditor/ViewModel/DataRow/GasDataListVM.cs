@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using WPSCommon.Services;
 using WPSCommon.Util;
 
 namespace WPSCommon.DataEditor.ViewModel.DataRow

@@ -6,7 +6,6 @@ using System.Windows.Forms.VisualStyles;
 using System.Xml.Serialization;
 using WPSMaker.Domain.JointDesign.Component;
 using WPSMaker.Domain.JointDesign.Dimension;
-using WPSMaker.Domain.Symbology;
 using WPSMaker.Util;
 using WW.Cad.Model;
 using WW.Cad.Model.Entities;

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Xml.Serialization;
 using WPSMaker.Domain.JointDesign.Component;
 using WPSMaker.Domain.JointDesign.Dimension;
-using WPSMaker.Domain.Symbology;
 using WPSMaker.Util;
 
 namespace WPSMaker.Domain.JointDesign.Design

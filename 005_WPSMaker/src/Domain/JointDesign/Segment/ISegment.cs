@@ -1,5 +1,4 @@
 using global::System.Drawing;
-using WPSMaker.Domain.Management;
 using WW.Cad.Model;
 using WW.Cad.Model.Entities;
 

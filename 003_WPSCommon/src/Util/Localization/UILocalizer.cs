@@ -3,12 +3,12 @@ using System.Reflection;
 using System.Windows;
 using System.Windows.Controls;
 
-namespace WPSCommon.Util
+namespace WPSCommon.Util.Localization
 {
     /// <summary>
     /// Localize UIControls on WPS Maker with language of the system
     /// </summary>
-    public class UILocalizer
+    public class UILocalizer : LocalizerBase
     {
         #region Singleton
 
@@ -28,6 +28,14 @@ namespace WPSCommon.Util
         }
 
         #endregion
+
+        /// <summary>
+        /// Looks the key up with the "ui." prefix of the UI texts.
+        /// </summary>
+        public string LocalizeWithUIPrefix(string key)
+        {
+            return Localize("ui." + key);
+        }
 
         /// <summary>
         /// Localize UIControls on WPS Maker
@@ -72,7 +80,7 @@ namespace WPSCommon.Util
             {
                 FrameworkElement itemAsControl = (FrameworkElement)obj;
                 string uidWithTooltip = "ui.tooltip." + GetUid(obj);
-                string translation = LocalizationManager.Instance.Localize(uidWithTooltip);
+                string translation = Localize(uidWithTooltip);
 
                 // if the toolTip has been translated then set it
                 if (uidWithTooltip != translation)
@@ -84,7 +92,7 @@ namespace WPSCommon.Util
             {
                 Button target = (Button)obj;
                 if (target.Content == null || target.Content is string)
-                    target.Content = LocalizationManager.Instance.Localize(uid);
+                    target.Content = Localize(uid);
 
                 return;
             }
@@ -93,7 +101,7 @@ namespace WPSCommon.Util
             {
                 CheckBox target = (CheckBox)obj;
                 if (target.Content == null || target.Content is string)
-                    target.Content = LocalizationManager.Instance.Localize(uid);
+                    target.Content = Localize(uid);
 
                 return;
             }
@@ -101,7 +109,7 @@ namespace WPSCommon.Util
             if (obj is GroupBox)
             {
                 GroupBox target = (GroupBox)obj;
-                target.Header = LocalizationManager.Instance.Localize(uid);
+                target.Header = Localize(uid);
 
                 return;
             }
@@ -110,7 +118,7 @@ namespace WPSCommon.Util
             {
                 Label target = (Label)obj;
                 if (target.Content == null || target.Content is string)
-                    target.Content = LocalizationManager.Instance.Localize(uid);
+                    target.Content = Localize(uid);
 
                 return;
             }
@@ -118,7 +126,7 @@ namespace WPSCommon.Util
             if (obj is MenuItem)
             {
                 MenuItem target = (MenuItem)obj;
-                target.Header = LocalizationManager.Instance.Localize(uid);
+                target.Header = Localize(uid);
 
                 return;
             }
@@ -126,7 +134,7 @@ namespace WPSCommon.Util
             if (obj is TabItem)
             {
                 TabItem target = (TabItem)obj;
-                target.Header = LocalizationManager.Instance.Localize(uid);
+                target.Header = Localize(uid);
 
                 return;
             }
@@ -134,7 +142,7 @@ namespace WPSCommon.Util
             if (obj is TextBlock)
             {
                 TextBlock target = (TextBlock)obj;
-                target.Text = LocalizationManager.Instance.Localize(uid);
+                target.Text = Localize(uid);
 
                 return;
             }
@@ -142,14 +150,14 @@ namespace WPSCommon.Util
             if (obj is TextBox)
             {
                 TextBox target = (TextBox)obj;
-                target.Text = LocalizationManager.Instance.Localize(uid);
+                target.Text = Localize(uid);
                 return;
             }
 
             if (obj is Window)
             {
                 Window target = (Window)obj;
-                target.Title = LocalizationManager.Instance.Localize(uid);
+                target.Title = Localize(uid);
                 return;
             }
 
@@ -158,7 +166,7 @@ namespace WPSCommon.Util
                 DataGrid target = (DataGrid)obj;
                 foreach (var column in target.Columns)
                 {
-                    column.Header = LocalizationManager.Instance.Localize(column.Header as string);
+                    column.Header = Localize(column.Header as string);
                 }
 
                 return;

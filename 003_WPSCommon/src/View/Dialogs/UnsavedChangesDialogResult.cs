@@ -1,0 +1,9 @@
+namespace WPSCommon.View.Dialogs
+{
+    public enum UnsavedChangesDialogResult
+    {
+        Save,
+        NotSave,
+        Cancel
+    }
+}

@@ -1,0 +1,52 @@
+using System.Collections.Generic;
+using System.IO;
+using WPSCommon.Util.Localization;
+using WPSCommon.Util.Serializing;
+using Xunit;
+
+namespace WPSMaker.Tests
+{
+    public class LocalizerTests
+    {
+        /// <summary>
+        /// Writes a dictionary where the program looks for it and loads it.
+        /// </summary>
+        private static void LoadLanguage(LocalizerBase localizer, string lang, Dictionary<string, string> entries)
+        {
+            string file = WPSCommon.Util.ResourceValues.Localization.DICT_PATH + lang + ".lang";
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(file)));
+            Serializing.BinSerialize(file, new SortedDictionary<string, string>(entries));
+            try
+            {
+                localizer.SetLanguage(lang);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void UILocalizerLooksUpWithUIPrefix()
+        {
+            LoadLanguage(UILocalizer.Instance, "xx-UI", new Dictionary<string, string> { { "ui.Save", "Sichern" }, { "Plain", "Schlicht" } });
+            Assert.Equal("Sichern", UILocalizer.Instance.LocalizeWithUIPrefix("Save"));
+            Assert.Equal(L10nStatus.FOUND, UILocalizer.Instance.Status);
+            Assert.Equal("Schlicht", UILocalizer.Instance.Localize("Plain"));
+            Assert.Equal("ui.Missing", UILocalizer.Instance.LocalizeWithUIPrefix("Missing"));
+            Assert.Equal(L10nStatus.NOT_FOUND, UILocalizer.Instance.Status);
+            Assert.Equal("ui.Save", UILocalizer.Instance.ReverseLocalize("Sichern"));
+            Assert.Equal("English", UILocalizer.Instance.GetCadEditorXLanguge());
+        }
+
+        [Fact]
+        public void DocumentLocalizerKeepsHyphenMarksOnlyWhenAsked()
+        {
+            LoadLanguage(DocumentLocalizer.Instance, "xx-DO", new Dictionary<string, string> { { "Remarks", "Be|mer|kun|gen" } });
+            Assert.Equal("Bemerkungen", DocumentLocalizer.Instance.Localize("Remarks"));
+            Assert.Equal("Be|mer|kun|gen", DocumentLocalizer.Instance.LocalizeWithHypenInfo("Remarks"));
+            Assert.Equal("Remarks", DocumentLocalizer.Instance.ReverseLocalize("Bemerkungen"));
+            Assert.Equal("a|b", DocumentLocalizer.Instance.Localize("a|b"));
+        }
+    }
+}
