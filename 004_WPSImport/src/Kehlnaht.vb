@@ -35,7 +35,7 @@ Public Class Kehlnaht
     ''' InvalidCastException. Index 29 True hides all dimensions, index 30 is the scale factor, and
     ''' index 24 equal to 1 switches to the large fonts.
     ''' </summary>
-    Public Function e(ByVal Nahtparameter() As String, ByVal g As Graphics)
+    Public Function Kehlnaht(ByVal Nahtparameter() As String, ByVal g As Graphics)
         Dickemass1 = CType(Nahtparameter(0), Decimal)
         Dickemass2 = CType(Nahtparameter(1), Decimal)
         Spaltmass = CType(Nahtparameter(2), Decimal)
@@ -483,7 +483,7 @@ Public Class Kehlnaht
 
         ' The result is a Decimal array. The first element is y0, the second is always 400, and
         ' the rest are always zero.
-        e = New Decimal() {y0, 400, 0, 0, 0, 0}
+        Kehlnaht = New Decimal() {y0, 400, 0, 0, 0, 0}
     End Function
     ''' <summary>
     ''' The parameter and return are untyped, so both are late bound as Object. For example, 90

@@ -38,7 +38,7 @@ Public Class Rohr
     ''' throws InvalidCastException, and the array needs at least 35 entries. Index 30 is the
     ''' drawing scale. The function returns a Decimal array typed as Object.
     ''' </summary>
-    Function f(ByVal Nahtparameter() As String, ByVal g As Graphics)
+    Function Rohr(ByVal Nahtparameter() As String, ByVal g As Graphics)
 
         Dickemass1 = Nahtparameter(0)
         Dickemass2 = Nahtparameter(1)

@@ -21,7 +21,7 @@ Public Class Stumpfnaht
     ''' extra dimensions. An empty Nahtart skips that plate. Any other value draws the plate but no
     ''' angle or radius labels.
     ''' </summary>
-    Public Function h(ByVal Nahtparameter() As String, ByVal g As Graphics)
+    Public Function Stumpfnaht(ByVal Nahtparameter() As String, ByVal g As Graphics)
         ' Model dimensions are multiplied by mf to get drawing units. The fixed offsets used below
         ' (150, 130, 110, 50, 37...) are drawing units and are not scaled by mf.
         Dickemass1 = Nahtparameter(0)
@@ -238,7 +238,7 @@ Public Class Stumpfnaht
                 ' Steghöhe
                 If Nahtart2 = "X" Or Nahtart2 = "DU" Then
                     g.DrawLine(pduenn, x0 + Spaltmass * mf + 110, y0 + dymass * mf - (Dickemass2 * mf) / 2, x0 + Spaltmass * mf + 110, y0 + dymass * mf - (Dickemass2 * mf) / 2 + nm2 * mf)
-                    g.DrawString(nm2, unmbfont, textfarbe, x0 + Spaltmass + 110, y0 + dymass * mf - (Dickemass2 * mf) / 2 + nm2 * mf / 2, leftformat)
+                    g.DrawString(nm2, unmbfont, textfarbe, x0 + Spaltmass * mf + 110, y0 + dymass * mf - (Dickemass2 * mf) / 2 + nm2 * mf / 2, leftformat)
                 End If
             End If
             ' Bauteilnummer
@@ -309,13 +309,13 @@ Public Class Stumpfnaht
             Dim apt2(2) As Point
 
             Dim ox As Decimal = (rad1u * mf) * Cos(deg2rad(b1))
-            Dim oy As Decimal = Tan(deg2rad(b1)) * ((Dickemass1 * mf - nm1 * mf + st1 * mf / 2 - rad1u * mf) + (rad1u * mf) * Sin(deg2rad(b1)))
+            Dim oy As Decimal = Tan(deg2rad(b1)) * ((Dickemass1 * mf - nm1 * mf - st1 * mf / 2 - rad1u * mf) + (rad1u * mf) * Sin(deg2rad(b1)))
 
             apt2(0) = New Point(CInt(x0 - (Spaltmass * mf) / 2 - ox - oy - (nbu * mf)), CInt(y0 + Dickemass1 / 2 * mf))
             apt2(1) = New Point(x0, CInt(y0 + mf * (Dickemass1 + Dickemass2) / 4 + (ndh * mf)))
 
             ox = (rad2u * mf) * Cos(deg2rad(b2))
-            oy = Tan(deg2rad(b2)) * ((Dickemass2 * mf - nm2 * mf + st2 * mf / 2 - rad2u * mf) + rad2u * mf * Sin(deg2rad(b2)))
+            oy = Tan(deg2rad(b2)) * ((Dickemass2 * mf - nm2 * mf - st2 * mf / 2 - rad2u * mf) + rad2u * mf * Sin(deg2rad(b2)))
 
             apt2(2) = New Point(CInt(x0 + (Spaltmass * mf) / 2 + ox + oy + nbu * mf), CInt(y0 + (dymass * mf) + Dickemass2 / 2 * mf))
 

@@ -32,7 +32,7 @@ Public Class Ecknaht
     Dim dx1 As Decimal
     Dim dx2 As Decimal
     Dim Winkel As Decimal
-    Public Function d(ByVal Nahtparameter() As String, ByVal g As System.Drawing.Graphics)
+    Public Function Ecknaht(ByVal Nahtparameter() As String, ByVal g As System.Drawing.Graphics)
         ' Every field is parsed fresh on each call. The indices are fixed positions in the
         ' parameter array, not in order: index 21 is st2 and 25 to 36 are skipped in places, so
         ' callers must keep this layout.
@@ -146,7 +146,7 @@ Public Class Ecknaht
             g.DrawLine(Hauptpen, p1, p2)
             Dim p3 As New Point(x0 + dx1 * mf - 150, y0 + mf * Dickemass1 / 2)
             d11 = CType(rad1u * mf, Double) * Math.Cos(deg2rad(b1))
-            d12 = Math.Tan(deg2rad(b1)) * (CType(Dickemass1 * mf - nm1 * mf + st1 * mf / 2 - rad1u * mf, Double) + rad1u * mf * Math.Sin(deg2rad(b1)))
+            d12 = Math.Tan(deg2rad(b1)) * (CType(Dickemass1 * mf - nm1 * mf - st1 * mf / 2 - rad1u * mf, Double) + rad1u * mf * Math.Sin(deg2rad(b1)))
             Dim p4 As New Point(x0 + dx1 * mf - Spaltmass * mf / 2 - d11 - d12, y0 + Dickemass1 / 2 * mf)
             g.DrawLine(Hauptpen, p3, p4)
             ' The root face is the vertical line at half the gap left of the offset position,
@@ -218,7 +218,7 @@ Public Class Ecknaht
             g.DrawLine(Hauptpen, p1, p2)
             Dim p3 As New Point(x0 - dx2 * mf + 150, y0 + dymass * mf + mf * Dickemass2 / 2)
             d11 = rad2u * mf * Math.Cos(deg2rad(b2))
-            d12 = Math.Tan(deg2rad(b2)) * (CType(Dickemass2 * mf - nm2 * mf + st2 * mf / 2 - rad2u * mf, Double) + rad2u * mf * Math.Sin(deg2rad(b2)))
+            d12 = Math.Tan(deg2rad(b2)) * (CType(Dickemass2 * mf - nm2 * mf - st2 * mf / 2 - rad2u * mf, Double) + rad2u * mf * Math.Sin(deg2rad(b2)))
             Dim p4 As New Point(CInt(x0 - dx2 * mf + Spaltmass * mf / 2 + d11 + d12), CInt(y0 + dymass * mf + Dickemass2 / 2 * mf))
             g.DrawLine(Hauptpen, p3, p4)
             g.DrawLine(Hauptpen, CSng(x0 - dx2 * mf + Spaltmass * mf / 2), CSng(y0 + dymass * mf - Dickemass2 * mf / 2 - st2 * mf / 2 + nm2 * mf), CSng(x0 - dx2 * mf + Spaltmass * mf / 2), CSng(y0 + dymass * mf + Dickemass2 * mf / 2 + st2 * mf / 2 - Dickemass2 * mf + nm2 * mf))
