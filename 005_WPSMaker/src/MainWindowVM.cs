@@ -21,6 +21,7 @@ using System.Drawing.Printing;
 using System.Text;
 using System.ComponentModel;
 using Application = System.Windows.Application;
+using ResourceValues = WPSCommon.Util.ResourceValues;
 
 namespace WPSMaker
 {

@@ -40,17 +40,17 @@ namespace WPSMaker.Domain
 
         public void SetDefaultValues()
         {
-            // One snapshot, so created, approved and released dates match exactly; values are
-            // appended, not replaced.
+            // One snapshot, so created, approved and released dates match exactly; it replaces
+            // the dates a template brought along.
             DateTime now = DateTime.Now;
             Parameter footerCreatedDateParameter = ModelTreeHelper.FindParameterForName("FooterCreatedDate", Parameters);
-            footerCreatedDateParameter.Values.Add(now);
+            footerCreatedDateParameter.Values = new List<object> { now };
 
             Parameter footerApprovedDateParameter = ModelTreeHelper.FindParameterForName("FooterApprovedDate", Parameters);
-            footerApprovedDateParameter.Values.Add(now);
+            footerApprovedDateParameter.Values = new List<object> { now };
 
             Parameter footerReleasedDateParameter = ModelTreeHelper.FindParameterForName("FooterReleasedDate", Parameters);
-            footerReleasedDateParameter.Values.Add(now);
+            footerReleasedDateParameter.Values = new List<object> { now };
 
         }
     }

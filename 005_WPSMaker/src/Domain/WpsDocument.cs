@@ -183,7 +183,7 @@ namespace WPSMaker.Domain
         // --------------------------------------------------------------------
         public void SetupMetadata() 
         {
-            StyleDataMetadata styleMetadata = MetadataManager.Instance.Data.StyleDataMetadata;
+            StyleSettingsMetadata styleMetadata = MetadataManager.Instance.Data.StyleDataMetadata;
 
             StyleSettings.Styles.ForEach(
                 delegate(ParameterGroup e)

@@ -120,12 +120,6 @@ namespace WPSMaker.Logic
                             MetadataManager.Instance.Data.ParameterGroupMetadatas));
                         layer.ParameterGroups.Add(weavingParameters);
                     }
-                    else
-                    {
-                        // With "weaving pass" selected and the group already there, the group is
-                        // removed, so a second call removes what the first added.
-                        layer.ParameterGroups.Remove(weavingParameters);
-                    }
                 }
                 else
                 {

@@ -7,6 +7,7 @@ using WPSCommon.Util;
 using WPSMaker.Model;
 using WPSMaker.Util;
 using WPSMaker.Domain.Interface;
+using ResourceValues = WPSCommon.Util.ResourceValues;
 
 namespace WPSMaker.Logic
 {
@@ -43,10 +44,11 @@ namespace WPSMaker.Logic
 			if (weldingProcess == null || thermalEfficiencySettings == null)
 				return null;
 
-			var thermalEfficiency = ModelTreeHelper.GetParameterForName(weldingProcess.Metadata.Number, thermalEfficiencySettings.ThermalEfficiencies);
+			var thermalEfficiency = ModelTreeHelper.FindParameterForName(weldingProcess.Metadata.Number, thermalEfficiencySettings.ThermalEfficiencies);
 
-			// No thermal efficiency set for this process means no result.
-			if (thermalEfficiency.Values.Count == 0 ||
+			// No thermal efficiency for this process, or none set, means no result.
+			if (thermalEfficiency == null ||
+				thermalEfficiency.Values.Count == 0 ||
 				thermalEfficiency.Values[0] == null)
 				return null;
 

@@ -979,12 +979,12 @@ namespace WPSMaker.Model
             }
 
             {
-                // Unlike PlateThickness, this is typed Double, though both are millimetre ranges.
+                // Like PlateThickness, a free text range in millimetres (document version 2.2.0).
                 ParameterMetadata parameterMetadata =
                     new ParameterMetadata
                         {
                             Name = "OutsideDiameter",
-                            Type = "Double",
+                            Type = "String",
                             ValueCustomizable = true,
                             Interval = true,
                             DefaultUnit = "MM"
@@ -2901,6 +2901,14 @@ namespace WPSMaker.Model
             oxyHydrogenWeldingMetadata.ParameterGroupMetadataReferences.Add(
                 new ParameterGroupMetadataReference(metadata.ParameterGroupMetadatas[14]));
             metadata.WeldingProcessMetadatas.Add(oxyHydrogenWeldingMetadata);
+
+            // Every process carries the heat input computed from its parameters (document
+            // version 2.1.0 and later).
+            foreach (var weldingProcessMetadata in metadata.WeldingProcessMetadatas)
+            {
+                weldingProcessMetadata.ParameterMetadatas.Add(
+                    new ParameterMetadata { Name = "HeatInput", Type = "String", ReadOnly = true });
+            }
 
             #endregion welding processes
 

@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using WPSCommon.Util;
+using ResourceValues = WPSCommon.Util.ResourceValues;
 
 
 namespace WPSMaker.Model

@@ -4,6 +4,7 @@ using WPSMaker.Logic;
 using WPSMaker.Model;
 using WPSMaker.Domain;
 using WPSMaker.Util;
+using ResourceValues = WPSCommon.Util.ResourceValues;
 
 namespace WPSMaker.ViewModel
 {

@@ -204,7 +204,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         /// set of points and computing the mim and max of those points.
         /// </summary>
         /// <returns></returns>
-        public WPSMaker.Domain.JointDesign.Design.BoundingBox3 ComputeBoundingBox()
+        public BoundingBox3 ComputeBoundingBox()
         {
             // Cache the parameters of all edges
             this.SetComponentTransformations();
@@ -223,7 +223,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         /// set of points and computing the mim and max of those points.
         /// </summary>
         /// <returns></returns>
-        public WPSMaker.Domain.JointDesign.Design.BoundingBox3 ComputeBoundingBox1()
+        public BoundingBox3 ComputeBoundingBox1()
         {
             // Cache the parameters of all edges
             this.SetComponentTransformations();
@@ -238,7 +238,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         /// set of points and computing the mim and max of those points.
         /// </summary>
         /// <returns></returns>
-        public WPSMaker.Domain.JointDesign.Design.BoundingBox3 ComputeBoundingBox2()
+        public BoundingBox3 ComputeBoundingBox2()
         {
             // Cache the parameters of all edges
             this.SetComponentTransformations();

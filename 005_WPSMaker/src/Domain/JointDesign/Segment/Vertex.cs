@@ -13,7 +13,7 @@ namespace WPSMaker.Domain.JointDesign.Segment
         public Vertex(){}
 
 
-        public Vertex(PointF position, double bulge)
+        public Vertex(PointF position, double bulge = 0)
         {
             Position = position;
             Bulge = bulge;
