@@ -1,0 +1,13 @@
+using System.Windows;
+
+namespace WPSMaker.View.Dialogs
+{
+    public partial class AboutDialog : Window
+    {
+        public AboutDialog()
+        {
+            InitializeComponent();
+            DataContext = new ViewModel.AboutDialogVM();
+        }
+    }
+}
