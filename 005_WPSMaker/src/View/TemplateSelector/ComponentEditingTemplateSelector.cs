@@ -19,6 +19,7 @@ namespace WPSMaker.View.TemplateSelector
         public DataTemplate ITemplate { get; set; }
         public DataTemplate PipeTemplate { get; set; }
         public DataTemplate FlangedPlateTemplate { get; set; }
+        public DataTemplate CornerWeldOpenPlateTemplate { get; set; }
 
         /// <summary>
         /// Returns null for a null item or an unlisted component type. An item that is not a
@@ -46,6 +47,8 @@ namespace WPSMaker.View.TemplateSelector
                         return PipeTemplate;
                     case WPSMaker.Domain.JointDesign.Component.ComponentType.FlangedPlate:
                         return FlangedPlateTemplate;
+                    case WPSMaker.Domain.JointDesign.Component.ComponentType.CornerWeldOpenPlate:
+                        return CornerWeldOpenPlateTemplate;
                     default:
                         break;
                 }

@@ -157,10 +157,11 @@ namespace WPSMaker.ViewModel.JointDesignVMs
                 if (this.selectPlateOrientationCmd == null)
                 {
                     // The command is created once and cached. Its action sets the orientation
-                    // without raising any property change.
+                    // and reports the design changed, so the drawing is redrawn.
                     this.selectPlateOrientationCmd = new RelayCommand<FilletWeldPlateOrientation>(new Action<FilletWeldPlateOrientation>((arg) =>
                         {
                             ((FilletWeldDesign)this.Design).PlateOrientation = arg;
+                            this.OnDataChanged(true);
                         }));
                 }
                 return this.selectPlateOrientationCmd;
