@@ -748,11 +748,11 @@ namespace WPSMaker
                     WPSCommon.View.Dialogs.UnsavedChangesDialog dialog = new WPSCommon.View.Dialogs.UnsavedChangesDialog(WpsDocumentVM.FilePath);
                     dialog.Owner = Application.Current.MainWindow;
                     dialog.ShowDialog();
-                    if (dialog.Result == UnsavedChangesDialogResult.kCancel)
+                    if (dialog.Result == UnsavedChangesDialogResult.Cancel)
                     {
                         return false;
                     }
-                    else if (dialog.Result == UnsavedChangesDialogResult.kSave)
+                    else if (dialog.Result == UnsavedChangesDialogResult.Save)
                     {
                         return Save();
                     }

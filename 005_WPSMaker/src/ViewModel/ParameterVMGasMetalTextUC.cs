@@ -12,7 +12,7 @@ namespace WPSMaker.ViewModel
     /// </summary>
     public class ParameterVMGasMetalTextUC : SimpleTextUC
     {
-        public ParameterVMGasMetalTextUC(ParameterVM parameterVM, WeldingProcessVM weldingProcessVM, DocumentSettings documentSettings, bool isPrinting, bool useDarkFieldHighlightColor, TextAlignment textAlignment = TextAlignment.Center)
+        public ParameterVMGasMetalTextUC(ParameterVM parameterVM, WeldingProcessVM weldingProcessVM, Domain.DocumentSettings documentSettings, bool isPrinting, bool useDarkFieldHighlightColor, TextAlignment textAlignment = TextAlignment.Center)
             : base(isPrinting, useDarkFieldHighlightColor, textAlignment)
         {
             // Create a dynamic binding

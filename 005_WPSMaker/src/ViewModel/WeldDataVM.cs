@@ -6,6 +6,7 @@ namespace WPSMaker.ViewModel
 
     using WPSMaker.Domain.Interface;
     using WPSMaker.Util;
+    using WPSCommon.Util;
 
     /// <summary>
     /// Wraps the weld data parameters and keeps the two base metal fields in step while one of them

@@ -124,7 +124,7 @@ namespace WPSMaker.View.Controller
                 // A page overflow is treated as unrecoverable and the application exits with code
                 // 1 after showing the message.
                 ErrorHandling.DisplayErrorMessage("Sorry, an internal problem was detected. Check your installation of WPS Maker. "
-                    + "To prevent further errors, WPS Maker is closing now.", ex, showReportOption: false);
+                    + "To prevent further errors, WPS Maker is closing now.", ex, localizing: false);
                 System.Environment.Exit(1);
             }
         }

@@ -1,5 +1,4 @@
 using System;
-using System.ComponentModel;
 using WPSCommon.Util;
 using WPSMaker.Domain.JointDesign.Component;
 using WPSMaker.Domain.JointDesign.Design;
