@@ -13,7 +13,9 @@ namespace WPSMaker
             InitializeComponent();
             var mainWindowVM = new MainWindowVM(PagesStackPanel, OverlayCanvas, this);
             DataContext = mainWindowVM;
-            mainWindowVM.NewCmd.Execute(null);
+            // The pages are laid out from their measured height, so the first document is built
+            // once the window is shown.
+            Loaded += (sender, e) => mainWindowVM.NewCmd.Execute(null);
         }
 
         /// <summary>
