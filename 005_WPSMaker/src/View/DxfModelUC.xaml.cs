@@ -217,7 +217,7 @@ namespace WPSMaker.View
                 lineWeight = 25;
             }
             // Hundredths of a millimetre to canvas units.
-            double thickness = Math.Max(lineWeight, 10) / 50.0;
+            double thickness = Math.Max((int)lineWeight, 10) / 50.0;
             double[] dashes = entity.LineType != null ? entity.LineType.Lengths : null;
 
             var line = entity as DxfLine;
@@ -453,6 +453,10 @@ namespace WPSMaker.View
 
         private void Stroke(Matrix m, double thickness, double[] dashes, bool closed, params Point[] points)
         {
+            if (!IsDrawable(points))
+            {
+                return;
+            }
             var path = new Path { Stroke = Brushes.Black, StrokeThickness = thickness, Data = Figure(m, closed, points) };
             if (dashes != null && dashes.Length > 0)
             {
@@ -466,7 +470,7 @@ namespace WPSMaker.View
         /// <summary>A filled arrow with its tip at tip, its base toward back.</summary>
         private void Arrow(Matrix m, Point tip, Vector back, double size)
         {
-            if (back.Length < 1e-12)
+            if (!(back.Length > 1e-12) || !IsDrawable(tip))
             {
                 return;
             }
@@ -476,7 +480,7 @@ namespace WPSMaker.View
             DrawingCanvas.Children.Add(new Path { Fill = Brushes.Black, Data = Figure(m, true, tip, basePoint + side, basePoint - side) });
         }
 
-        private static PathGeometry Figure(Matrix m, bool closed, Point[] points)
+        private static PathGeometry Figure(Matrix m, bool closed, params Point[] points)
         {
             var figure = new PathFigure { StartPoint = m.Transform(points[0]), IsClosed = closed, IsFilled = closed };
             figure.Segments.Add(new PolyLineSegment(points.Skip(1).Select(m.Transform), true));
@@ -499,7 +503,7 @@ namespace WPSMaker.View
         /// </summary>
         private void Text(Matrix m, string text, Point anchor, double height, double angle, double alignX, double alignY)
         {
-            if (string.IsNullOrEmpty(text))
+            if (string.IsNullOrEmpty(text) || !IsDrawable(anchor) || !(height > 0))
             {
                 return;
             }
@@ -510,14 +514,16 @@ namespace WPSMaker.View
                 // DXF gives the cap height, WPF the em size.
                 FontSize = Math.Max(height * Math.Sqrt(Math.Abs(m.Determinant)) / 0.7, 0.1),
                 Foreground = Brushes.Black,
+                TextAlignment = alignX == 0 ? TextAlignment.Left : alignX == 1 ? TextAlignment.Right : TextAlignment.Center,
                 RenderTransformOrigin = new Point(alignX, alignY),
                 RenderTransform = new RotateTransform(Math.Atan2(direction.Y, direction.X) * 180 / Math.PI)
             };
+            // Measured in place, with the font it inherits.
+            DrawingCanvas.Children.Add(textBlock);
             textBlock.Measure(new Size(double.PositiveInfinity, double.PositiveInfinity));
             Point p = m.Transform(anchor);
             Canvas.SetLeft(textBlock, p.X - alignX * textBlock.DesiredSize.Width);
             Canvas.SetTop(textBlock, p.Y - alignY * textBlock.DesiredSize.Height);
-            DrawingCanvas.Children.Add(textBlock);
         }
 
         /// <summary>A dimension value as the dimension style shows it (rounding, zero suppression).</summary>
@@ -544,6 +550,12 @@ namespace WPSMaker.View
                 text = text.Substring(1);
             }
             return text == "-0" ? "0" : text;
+        }
+
+        /// <summary>At least one point, none of them NaN or infinite (an undefined dimension has such points).</summary>
+        private static bool IsDrawable(params Point[] points)
+        {
+            return points.Length > 0 && points.All(p => !double.IsNaN(p.X + p.Y) && !double.IsInfinity(p.X + p.Y));
         }
 
         private static Point P(Point3D p)
@@ -581,22 +593,23 @@ namespace WPSMaker.View
         private void RedrawSegments()
         {
             SegmentCanvas.Children.Clear();
-            if (!ShowWeldBuildup || WBSegments == null)
+            if (!ShowWeldBuildup)
             {
                 return;
             }
-            for (int i = 0; i < WBSegments.Count; i++)
+            List<WeldBuildupSegment> segments = WBSegments ?? new List<WeldBuildupSegment>();
+            for (int i = 0; i < segments.Count; i++)
             {
-                WeldBuildupSegment segment = WBSegments[i];
+                WeldBuildupSegment segment = segments[i];
                 Point[] points = i == dragSegment ? dragPoints : GetPoints(segment);
                 string data = i == dragSegment ? WeldBuildupSegment.CreateCardinalSplinePathString(points) : segment.Path;
                 var path = new Path { Stroke = Brushes.Blue, StrokeThickness = 1, Data = Geometry.Parse(data) };
                 SegmentCanvas.Children.Add(path);
                 var label = new TextBlock { Text = segment.Label, FontSize = 8, Foreground = Brushes.Blue };
+                SegmentCanvas.Children.Add(label);
                 label.Measure(new Size(double.PositiveInfinity, double.PositiveInfinity));
                 Canvas.SetLeft(label, points[1].X - label.DesiredSize.Width / 2);
                 Canvas.SetTop(label, points[1].Y - label.DesiredSize.Height / 2);
-                SegmentCanvas.Children.Add(label);
                 if (WBEditMode == WeldBuildupUCEditMode.Modify)
                 {
                     foreach (Point p in points)
@@ -642,12 +655,12 @@ namespace WPSMaker.View
 
         private void Root_MouseLeftButtonDown(object sender, MouseButtonEventArgs e)
         {
-            if (!ShowWeldBuildup || WBSegments == null || WBEditMode == WeldBuildupUCEditMode.None)
+            if (!ShowWeldBuildup || WBEditMode == WeldBuildupUCEditMode.None)
             {
                 return;
             }
             Point click = e.GetPosition(Root);
-            var segments = new List<WeldBuildupSegment>(WBSegments);
+            var segments = new List<WeldBuildupSegment>(WBSegments ?? new List<WeldBuildupSegment>());
             switch (WBEditMode)
             {
                 case WeldBuildupUCEditMode.Add:
@@ -655,7 +668,7 @@ namespace WPSMaker.View
                     if (pendingPoints.Count == 3)
                     {
                         segments.Add(new WeldBuildupSegment(pendingPoints.ToArray(), NextLabel(segments)));
-                        WBSegments = segments;
+                        SetCurrentValue(WBSegmentsProperty, segments);
                     }
                     RedrawSegments();
                     break;
@@ -666,7 +679,7 @@ namespace WPSMaker.View
                     if (hit != null)
                     {
                         segments.Remove(hit);
-                        WBSegments = segments;
+                        SetCurrentValue(WBSegmentsProperty, segments);
                     }
                     break;
                 case WeldBuildupUCEditMode.Modify:
@@ -714,7 +727,7 @@ namespace WPSMaker.View
             WeldBuildupSegment moved = segments[dragSegment];
             segments[dragSegment] = new WeldBuildupSegment(moved.Uid, dragPoints, moved.Label);
             dragSegment = -1;
-            WBSegments = segments;
+            SetCurrentValue(WBSegmentsProperty, segments);
         }
 
         /// <summary>The smallest positive number not yet used as a label.</summary>
