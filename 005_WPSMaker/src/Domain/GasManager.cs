@@ -23,21 +23,23 @@ namespace WPSMaker.Domain
             }
         }
 
-        public List<Gas> Gases { get; private set; }
+        public IEnumerable<Gas> Gases { get; private set; }
 
-        public List<GasGroup> GasGroups { get; private set; }
+        public IEnumerable<GasGroup> GasGroups { get; private set; }
 
         public void ReadGasFiles()
         {
-            Gases = new List<Gas>();
-            GasGroups = new List<GasGroup>();
+            var gases = new List<Gas>();
+            var gasGroups = new List<GasGroup>();
+            Gases = gases;
+            GasGroups = gasGroups;
             var files = CatalogueFiles.Read("Gases");
 
             // "#Reference;Symbol;CO2 [%];O2 [%];Ar [%];He [%];H2 [%];N2 [%];NO[%];Prozesse"
             foreach (var row in files.Where(f => f.Item1.StartsWith("#Reference;Symbol;")).SelectMany(f => f.Item2).Where(r => r.Count == 10))
             {
                 string[] processes = row[9].Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries);
-                GasGroups.Add(new GasGroup
+                gasGroups.Add(new GasGroup
                     {
                         Symbol = row[1], CO2Rate = row[2], O2Rate = row[3], ArRate = row[4], HeRate = row[5], H2Rate = row[6], N2Rate = row[7], NORate = row[8],
                         AllProcesses = processes.Contains("all"),
@@ -49,14 +51,14 @@ namespace WPSMaker.Domain
             // "Tradename;Manufacturer;Symbol;Reference;Designation;CO2 [%];O2 [%];Ar [%];He [%];H2 [%];N2 [%];NO [%]"
             foreach (var row in files.Where(f => f.Item1.StartsWith("Tradename;Manufacturer;Symbol;")).SelectMany(f => f.Item2).Where(r => r.Count == 12))
             {
-                var group = GasGroups.FirstOrDefault(g => g.Symbol == row[2]);
+                var group = gasGroups.FirstOrDefault(g => g.Symbol == row[2]);
                 if (group == null)
                 {
                     // A gas of a symbol that has no group gets its own group, usable for every process.
                     group = new GasGroup { Symbol = row[2], AllProcesses = true, ProcessNumbers = new int[0] };
-                    GasGroups.Add(group);
+                    gasGroups.Add(group);
                 }
-                Gases.Add(new Gas
+                gases.Add(new Gas
                     {
                         TradeName = row[0], Manufacturer = row[1], GasGroup = group, Reference = row[3], Designation = row[4],
                         CO2Rate = row[5], O2Rate = row[6], ArRate = row[7], HeRate = row[8], H2Rate = row[9], N2Rate = row[10], NORate = row[11]

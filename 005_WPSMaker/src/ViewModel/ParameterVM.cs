@@ -291,6 +291,17 @@ namespace WPSMaker.ViewModel
         }
 
         /// <summary>
+        /// The parameter this view model edits.
+        /// </summary>
+        public Parameter Parameter
+        {
+            get
+            {
+                return parameter;
+            }
+        }
+
+        /// <summary>
         /// Gets or sets the native values of the parameter.
         /// </summary>
         public List<object> NativeValues
