@@ -61,8 +61,11 @@ namespace WPSMaker.ViewModel
                         {
                             // Builds a fresh document from defaults and overwrites the user
                             // template file with it.
+                            // The template takes no document number: the counter is kept.
+                            int counter = DocumentIdCounter;
                             WpsDocument wpsDocument = WpsDocumentLogic.CreateNew(true);
                             WpsDocumentLogic.Save(wpsDocument, ResourceValues.DocumentTemplates.USER_FILE_PATH);
+                            DocumentIdCounter = counter;
                         }
                     );
                 }

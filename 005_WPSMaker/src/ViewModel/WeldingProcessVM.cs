@@ -159,6 +159,8 @@ namespace WPSMaker.ViewModel
                            // nothing.
                            this.ParameterGroupVMs.Remove(this.ParameterGroupVMs.FirstOrDefault(i => i.EqualsModel(pg)));
                        }
+                       // A removed electrode no longer counts in the heat input.
+                       this.UpdateHeatInputCalculation();
                    }
                };
             // Must run after InitComponents so the group view models exist when handlers are
