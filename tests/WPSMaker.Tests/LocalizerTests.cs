@@ -6,6 +6,7 @@ using Xunit;
 
 namespace WPSMaker.Tests
 {
+    [Collection("Program")]
     public class LocalizerTests
     {
         /// <summary>
