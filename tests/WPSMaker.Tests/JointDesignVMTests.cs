@@ -34,7 +34,7 @@ namespace WPSMaker.Tests
 
         public JointDesignVMTests()
         {
-            MetadataManager.Instance.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Resources", "metadata.xml"));
+            MetadataManager.Instance.Load(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Resources", "metadata.xml"));
             UserSettingsManager.Instance.Create();
             var doc = new WpsDocument();
             doc.CreateNew();
