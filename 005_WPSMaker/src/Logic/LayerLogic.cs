@@ -110,7 +110,8 @@ namespace WPSMaker.Logic
             // A layer without a WeavingType parameter keeps its groups as they are.
             if (weavingType != null)
             {
-                if (((string)weavingType.Values[0]).Replace(" ", "").ToLowerInvariant() ==
+                // A cleared weaving type has no value and is no weaving pass.
+                if (((weavingType.Values.FirstOrDefault() as string) ?? "").Replace(" ", "").ToLowerInvariant() ==
                                   "weavingpass")
                 {
                     if (weavingParameters == null)
