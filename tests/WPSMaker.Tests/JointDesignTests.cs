@@ -1,0 +1,82 @@
+using System;
+using System.IO;
+using System.Linq;
+using WPSMaker.Domain;
+using WPSMaker.Domain.JointDesign;
+using WPSMaker.Domain.JointDesign.Component;
+using WPSMaker.Domain.JointDesign.Design;
+using WW.Cad.Drawing;
+using WW.Cad.IO;
+using WW.Cad.Model;
+using WW.Math;
+using Xunit;
+using static WPSMaker.Tests.ProgramFixture;
+
+namespace WPSMaker.Tests
+{
+    public class JointDesignTests
+    {
+        /// <summary>Entity kinds of the model space and of each block, by block name.</summary>
+        private static string[] Describe(DxfModel model)
+        {
+            return model.Blocks.Select(b => b.Name + ": " + string.Join(" ", b.Entities.Select(e => e.GetType().Name)))
+                .Concat(new[] { string.Join(" ", model.Entities.Select(e => e.GetType().Name)) }).ToArray();
+        }
+
+        private static double[] Bounds(DxfModel model)
+        {
+            var calculator = new BoundsCalculator();
+            calculator.GetBounds(model);
+            Point3D c1 = calculator.Bounds.Corner1, c2 = calculator.Bounds.Corner2;
+            return new[] { c1.X, c1.Y, c2.X, c2.Y }.Select(v => Math.Round(v, 6)).ToArray();
+        }
+
+        /// <summary>Together the rows use every component a design offers.</summary>
+        [Theory]
+        [InlineData("ButtWeld", "I", "Y", 2)]
+        [InlineData("ButtWeld", "X", "DU", 0)]
+        [InlineData("ButtWeld", "U", "U", 1)]
+        [InlineData("FilletWeld", "Plate", "Y", 1)]
+        [InlineData("CornerWeld", "CornerWeldOpenPlate", "CornerWeldOpenPlate", 0)]
+        [InlineData("OverlapWeld", "Plate", "Plate", 1.5)]
+        [InlineData("FlangedWeld", "FlangedPlate", "FlangedPlate", 1)]
+        public void EveryDesignGivesADxfThatIsWrittenAndReadBack(string type, string component1, string component2, double gap)
+        {
+            // Enum values in InlineData make test discovery load PresentationCore, which Mono lacks.
+            var first = (ComponentType)Enum.Parse(typeof(ComponentType), component1);
+            var second = (ComponentType)Enum.Parse(typeof(ComponentType), component2);
+            DesignBase design = DesignBase.CreateDesign((DesignType)Enum.Parse(typeof(DesignType), type));
+            // As the dialog does, a component the design does not bring yet is chosen.
+            if (design.Component1?.Type != first) design.SetDefaultComponent(first, 1);
+            if (design.Component2?.Type != second) design.SetDefaultComponent(second, 2);
+            design.GetType().GetProperty("Gap")?.SetValue(design, gap);
+            design.SetCanvasSize(new System.Windows.Point(400, 300));
+            design.DimensioningFontSize = 8;
+            Assert.Equal(new[] { first, second }, new[] { design.Component1.Type, design.Component2.Type });
+            var drawing = new JointDrawing { Design = design };
+
+            drawing.UpdateDrawingDxf();
+            drawing.UpdateBoundsDxf();
+
+            using (var files = new Installed())
+            {
+                string path = files.Keep(TempFile(".dxf"));
+                DxfWriter.Write(path, drawing.DrawingJDDxf);
+                DxfModel back = CadReader.Read(path);
+
+                Assert.Equal(Describe(drawing.DrawingJDDxf), Describe(back));
+                Assert.Equal(new[] { design.Component1.Name + 1, design.Component2.Name + 2 }, back.Blocks.Select(b => b.Name));
+                Assert.Equal(Bounds(drawing.DrawingJDDxf), Bounds(back));
+                // Drawn again, the dimensions are not doubled.
+                Assert.Equal(Describe(drawing.DrawingJDDxf), Describe(design.GetDxf(true)));
+            }
+            // The corners come from the weld build-up drawing; it and the joint design drawing hold both components.
+            BoundingBox3 box = design.ComputeBoundingBox();
+            Assert.True(box.Size() > 0);
+            Assert.True(drawing.Corner1.X <= box.Corner1.X + 1e-6 && drawing.Corner1.Y <= box.Corner1.Y + 1e-6);
+            Assert.True(drawing.Corner2.X >= box.Corner2.X - 1e-6 && drawing.Corner2.Y >= box.Corner2.Y - 1e-6);
+            double[] jd = Bounds(drawing.DrawingJDDxf);
+            Assert.True(jd[0] <= drawing.Corner1.X + 1e-6 && jd[2] >= drawing.Corner2.X - 1e-6);
+        }
+    }
+}
