@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using WPSCommon.Util;
 using WPSMaker.Domain;
@@ -26,30 +25,18 @@ namespace WPSMaker.Tests
             "Resources/BaseMetals/data/user.csv", "Resources/FillerMetals/data/user.csv", "Resources/Gases/data/user.csv"
         };
 
-        private readonly List<string> installed = new List<string>();
-        private readonly Dictionary<string, byte[]> userFilesBefore = new Dictionary<string, byte[]>();
+        private readonly Installed installed = new Installed();
 
         protected InstalledProgram(bool load = true)
         {
             string target = UserDataFolder.GetApplicationPath() + "Resources";
             foreach (string file in Directory.GetFiles(Shipped, "*", SearchOption.AllDirectories))
             {
-                string copy = target + file.Substring(Shipped.Length);
-                if (!File.Exists(copy))
-                {
-                    installed.Add(copy);
-                }
-                Directory.CreateDirectory(Path.GetDirectoryName(copy));
-                File.Copy(file, copy, true);
+                File.Copy(file, installed.Keep(target + file.Substring(Shipped.Length)), true);
             }
             foreach (string name in UserFiles)
             {
-                string path = Path.Combine(UserFolder, name);
-                if (File.Exists(path))
-                {
-                    userFilesBefore[path] = File.ReadAllBytes(path);
-                    File.Delete(path);
-                }
+                File.Delete(installed.Keep(Path.Combine(UserFolder, name)));
             }
             if (load)
             {
@@ -81,17 +68,7 @@ namespace WPSMaker.Tests
 
         public void Dispose()
         {
-            installed.ForEach(File.Delete);
-            foreach (string name in UserFiles)
-            {
-                string path = Path.Combine(UserFolder, name);
-                File.Delete(path);
-                if (userFilesBefore.ContainsKey(path))
-                {
-                    Directory.CreateDirectory(Path.GetDirectoryName(path));
-                    File.WriteAllBytes(path, userFilesBefore[path]);
-                }
-            }
+            installed.Dispose();
         }
     }
 }
