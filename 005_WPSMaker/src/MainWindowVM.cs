@@ -393,7 +393,7 @@ namespace WPSMaker
                           }
                           catch (Exception)
                           {
-                              ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", null, false);
+                              ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", null, true);
                           }
                       }
                   }));

@@ -1,5 +1,7 @@
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 using WPSCommon.Util.Localization;
 using WPSCommon.Util.Serializing;
 using Xunit;
@@ -48,6 +50,36 @@ namespace WPSMaker.Tests
             Assert.Equal("Be|mer|kun|gen", DocumentLocalizer.Instance.LocalizeWithHypenInfo("Remarks"));
             Assert.Equal("Remarks", DocumentLocalizer.Instance.ReverseLocalize("Bemerkungen"));
             Assert.Equal("a|b", DocumentLocalizer.Instance.Localize("a|b"));
+        }
+    }
+
+    [Collection("Program")]
+    public class ShippedDictionaryTests : InstalledProgram
+    {
+        /// <summary>
+        /// The document shows the metadata's parameter, group and process names, custom labels and
+        /// units through DocumentLocalizer; the thermal efficiency parameters are named by process
+        /// numbers, which are looked up as they are.
+        /// </summary>
+        [Fact]
+        public void EveryMetadataTextIsInTheShippedDictionary()
+        {
+            DocumentLocalizer.Instance.SetLanguage("en-US");
+            XNamespace ns = "http://www.pelletia.de/wps-maker/metadata";
+            var metadata = XDocument.Load(WPSCommon.Util.ResourceValues.Metadata.INSTALL_FILE_PATH).Root;
+            var texts = metadata.Descendants()
+                .Where(e => !e.Ancestors(ns + "ThermalEfficiencyMetadata").Any())
+                .SelectMany(e => new[] { (string)e.Attribute("Name"), (string)e.Attribute("ShortName") })
+                .Concat(metadata.Descendants(ns + "DefaultCustomLabel").Select(e => e.Value))
+                .Concat(metadata.Descendants(ns + "DefaultUnit").Select(e => e.Value))
+                .Concat(metadata.Descendants(ns + "UnitPresents").Elements().Select(e => e.Value))
+                .Where(text => !string.IsNullOrEmpty(text)).Distinct();
+
+            Assert.Empty(texts.Where(text =>
+            {
+                DocumentLocalizer.Instance.Localize(text);
+                return DocumentLocalizer.Instance.Status == L10nStatus.NOT_FOUND;
+            }));
         }
     }
 }

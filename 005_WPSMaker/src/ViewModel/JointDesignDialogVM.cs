@@ -139,7 +139,7 @@ namespace WPSMaker.ViewModel
                                         }
                                         catch (Exception ex)
                                         {
-                                            ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", ex);
+                                            ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", ex, true);
                                         }
                                     }
                                 },
@@ -200,7 +200,7 @@ namespace WPSMaker.ViewModel
                                 }
                                 catch (Exception ex)
                                 {
-                                    ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", ex);
+                                    ErrorHandling.DisplayErrorMessage("ui.SorryTheFileCouldNotBeSaved", ex, true);
                                 }
                                 finally
                                 {
@@ -269,7 +269,7 @@ namespace WPSMaker.ViewModel
                                     catch (Exception)
                                     {
                                         ErrorHandling.DisplayErrorMessage(
-                                            "ui.dlg.jd.SorryThereWasAProblemWithTheFileFormat");
+                                            "ui.dlg.jd.SorryThereWasAProblemWithTheFileFormat", null, true);
                                     }
                                 }
                             });

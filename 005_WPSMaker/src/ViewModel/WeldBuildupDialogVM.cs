@@ -145,7 +145,7 @@ namespace WPSMaker.ViewModel
                             }
                             catch (Exception)
                             {
-                                ErrorHandling.DisplayErrorMessage("ui.dlg.jd.SorryThereWasAProblemWithTheFileFormat");
+                                ErrorHandling.DisplayErrorMessage("ui.dlg.jd.SorryThereWasAProblemWithTheFileFormat", null, true);
                             }
                         }
                     }
