@@ -22,7 +22,6 @@ namespace WW.Cad.Model.Entities
     public enum TextVerticalAlignment
     {
         Baseline = 0,
-        Bottom = 1,
         Middle = 2,
         Top = 3,
     }
@@ -31,13 +30,8 @@ namespace WW.Cad.Model.Entities
     public enum AttachmentPoint
     {
         TopLeft = 1,
-        TopCenter = 2,
-        TopRight = 3,
-        MiddleLeft = 4,
         MiddleCenter = 5,
-        MiddleRight = 6,
         BottomLeft = 7,
-        BottomCenter = 8,
         BottomRight = 9,
     }
 

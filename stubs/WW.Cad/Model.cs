@@ -32,9 +32,6 @@ namespace WW.Cad.Base
     /// <summary>Zero suppression of dimension values; the numbers are the DXF DIMZIN values.</summary>
     public enum ZeroHandling
     {
-        /// <summary>No decimal zeros are suppressed (DXF default).</summary>
-        SuppressZeroFeetAndZeroInches = 0,
-
         /// <summary>0.50 is shown as .5.</summary>
         SuppressDecimalLeadingAndTrailingZeroes = 12,
     }

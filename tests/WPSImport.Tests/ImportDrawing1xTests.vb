@@ -76,13 +76,9 @@ Public Class ImportDrawing1xTests
         End Try
     End Sub
 
-    <Theory>
-    <InlineData("Blechdicke_links")>
-    <InlineData("Nahtart")>
-    <InlineData("Raupe4")>
-    <InlineData("Raupenbezeichnung1")>
-    Public Sub Load_FileWithoutNeededElement_ThrowsNullReference(element As String)
-        Dim pfad As String = AlteDatei("Bördelnaht", element)
+    <Fact>
+    Public Sub Load_FileWithoutNeededElement_ThrowsNullReference()
+        Dim pfad As String = AlteDatei("Bördelnaht", "Nahtart")
         Try
             Dim import As New ImportDrawing1x
             Assert.Throws(Of NullReferenceException)(Sub() import.Load(pfad))

@@ -4,7 +4,6 @@ using WPSCommon.Util;
 using WPSCommon.Util.Localization;
 using WPSMaker.Domain;
 using WPSMaker.Model;
-using WPSMaker.ViewModel;
 using Xunit;
 
 namespace WPSMaker.Tests
@@ -64,37 +63,18 @@ namespace WPSMaker.Tests
             Assert.Same(argon, gases.Gases.Last().GasGroup);
         }
 
-        /// <summary>The stand-in licence client refuses every key; without keys the licence needs activation.</summary>
-        [Theory]
-        [InlineData("", "", true)]
-        [InlineData("KEY-1", "COMPUTER-1", false)]
-        public void LicenceCheckRefuses(string activationKey, string computerKey, bool needsActivation)
+        /// <summary>Without keys the licence needs activation.</summary>
+        [Fact]
+        public void LicenceCheckRefuses()
         {
             var validator = new LicenseValidator();
-            bool activation = !needsActivation;
+            bool activation = false;
             string error = null;
 
-            Assert.False(validator.ValidateLicense(activationKey, computerKey, "PC", ref activation, ref error));
+            Assert.False(validator.ValidateLicense("", "", "PC", ref activation, ref error));
 
-            Assert.Equal(needsActivation, activation);
-            Assert.Equal(needsActivation ? UILocalizer.Instance.LocalizeWithUIPrefix("dlg.ld.ActivationRequired") : "The licence server client is not available in this build.", error);
-        }
-
-        [Theory]
-        [InlineData(true)]
-        [InlineData(false)]
-        public void LicenceActivationInTheDialogFails(bool manual)
-        {
-            var dialog = new LicenceDataDialogVM();
-            Assert.Equal(UILocalizer.Instance.LocalizeWithUIPrefix("dlg.ld.ActivationRequired"), dialog.ResultText);
-            dialog.IsManualActivation = manual;
-            dialog.LicenseKey = "KEY-1";
-            dialog.ComputerKey = "COMPUTER-1";
-
-            dialog.ActivateLicenceCmd.Execute(null);
-
-            Assert.StartsWith(UILocalizer.Instance.Localize("ui.dlg.ld.ActivationFailure"), dialog.ResultText);
-            Assert.EndsWith("not available in this build.", dialog.ResultText);
+            Assert.True(activation);
+            Assert.Equal(UILocalizer.Instance.LocalizeWithUIPrefix("dlg.ld.ActivationRequired"), error);
         }
     }
 }

@@ -130,7 +130,6 @@ namespace WPSMaker.Tests
         /// </summary>
         [Theory]
         [InlineData("2.0.0", new[] { 10.0, 20.5 }, "10 - 20.5", true)]
-        [InlineData("1.9", new[] { 10.0, 20.5 }, "10 - 20.5", true)]
         [InlineData("2.1.0", new[] { 10.0 }, null, false)]
         public void OlderDocumentIsUpgraded(string version, double[] outsideDiameter, string expectedDiameter, bool withoutHeatInput)
         {

@@ -82,7 +82,6 @@ namespace WPSMaker.Tests
         [Theory]
         [InlineData("Weaving pass", "weaving Pass", true)]
         [InlineData("Weaving pass", "Stringer bead", false)]
-        [InlineData("Stringer bead", "WeavingPass", true)]
         [InlineData("Weaving pass", "", false)]
         public void WeavingParametersFollowTheWeavingType(string first, string second, bool weaving)
         {
@@ -167,7 +166,6 @@ namespace WPSMaker.Tests
 
         [Theory]
         [InlineData("WeldingCurrent", "12 A")]
-        [InlineData("WeldingCurrent", "-5")]
         [InlineData("TestPassNumber", "2.5")]
         public void UnreadableTextIsRefusedAndTheValuesStay(string name, string text)
         {

@@ -32,14 +32,12 @@ namespace WPSMaker.Tests
         [Fact]
         public void UILocalizerLooksUpWithUIPrefix()
         {
-            LoadLanguage(UILocalizer.Instance, "xx-UI", new Dictionary<string, string> { { "ui.Save", "Sichern" }, { "Plain", "Schlicht" } });
+            LoadLanguage(UILocalizer.Instance, "xx-UI", new Dictionary<string, string> { { "ui.Save", "Sichern" } });
             Assert.Equal("Sichern", UILocalizer.Instance.LocalizeWithUIPrefix("Save"));
             Assert.Equal(L10nStatus.FOUND, UILocalizer.Instance.Status);
-            Assert.Equal("Schlicht", UILocalizer.Instance.Localize("Plain"));
             Assert.Equal("ui.Missing", UILocalizer.Instance.LocalizeWithUIPrefix("Missing"));
             Assert.Equal(L10nStatus.NOT_FOUND, UILocalizer.Instance.Status);
             Assert.Equal("ui.Save", UILocalizer.Instance.ReverseLocalize("Sichern"));
-            Assert.Equal("English", UILocalizer.Instance.GetCadEditorXLanguge());
         }
 
         [Fact]

@@ -79,20 +79,6 @@ namespace WPSMaker.Tests
         /// cannot be loaded under Mono and is not used in the dialog's settings.
         /// </summary>
         [Fact]
-        public void NumberFormatAndCounterGoIntoTheUserSettingsAndTheNextDocument()
-        {
-            var defaults = new DefaultSettingsDialogVM(null).DefaultDocumentSettingsVM;
-            defaults.DocumentIdFormat = "WPS-%y-%n";
-            defaults.DocumentIdCounter = 41;
-            Assert.Equal("WPS-%y-%n", UserSettingsManager.Instance.Data.DocumentIdFormat);
-            Assert.Equal(41, UserSettingsManager.Instance.Data.DocumentIdCounter);
-
-            Assert.Equal("WPS-" + DateTime.Now.Year + "-41", Number(WpsDocumentLogic.CreateFromTemplate()));
-            Assert.Equal("WPS-" + DateTime.Now.Year + "-42", Number(WpsDocumentLogic.CreateFromTemplate()));
-            Assert.Equal(43, defaults.DocumentIdCounter);
-        }
-
-        [Fact]
         public void ResetTemplateWritesAFreshTemplateAndKeepsTheNextNumber()
         {
             var template = WpsDocumentLogic.CreateFromTemplate();

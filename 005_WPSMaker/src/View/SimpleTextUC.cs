@@ -58,12 +58,6 @@ namespace WPSMaker.View
             }
         }
 
-        public string Text
-        {
-            get { return (string)GetValue(TextProperty); }
-            set { SetValue(TextProperty, value); }
-        }
-
         /// <summary>
         /// Null leaves the cell read-only.
         /// </summary>
