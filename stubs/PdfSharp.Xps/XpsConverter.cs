@@ -36,7 +36,7 @@ namespace PdfSharp.Xps
                     pdfPage.Height = XUnit.FromPresentation(Number(fixedPage, "Height", 1056));
                     using (XGraphics gfx = XGraphics.FromPdfPage(pdfPage, XGraphicsUnit.Presentation))
                     {
-                        new PageRenderer(xpsDocument, pageUri, gfx).DrawChildren(fixedPage);
+                        new PageRenderer(xpsDocument, pageUri, fixedPage, gfx).DrawChildren(fixedPage);
                     }
                 }
                 pdfDocument.Save(pdfFilename);
@@ -50,20 +50,27 @@ namespace PdfSharp.Xps
         }
 
         /// <summary>
-        /// Draws the elements of one fixed page. Opacity, gradients, tiling and dashes are left
-        /// out: shapes get their solid colours, image brushes their picture.
+        /// Draws the elements of one fixed page. Opacity, gradients and tiling are left out:
+        /// shapes get their solid colours, image brushes their picture.
         /// </summary>
         private class PageRenderer
         {
             private readonly XpsDocument document;
             private readonly Uri pageUri;
             private readonly XGraphics gfx;
+            /// <summary>
+            /// The entries of the page's resource dictionary, by their x:Key.
+            /// </summary>
+            private readonly Dictionary<string, XElement> resources;
 
-            public PageRenderer(XpsDocument document, Uri pageUri, XGraphics gfx)
+            public PageRenderer(XpsDocument document, Uri pageUri, XElement fixedPage, XGraphics gfx)
             {
                 this.document = document;
                 this.pageUri = pageUri;
                 this.gfx = gfx;
+                resources = fixedPage.Elements().Where(e => e.Name.LocalName == "FixedPage.Resources").Elements()
+                    .Where(e => e.Name.LocalName == "ResourceDictionary").Elements()
+                    .ToDictionary(e => (string)e.Attributes().First(a => a.Name.LocalName == "Key"));
             }
 
             public void DrawChildren(XElement parent)
@@ -132,6 +139,13 @@ namespace PdfSharp.Xps
                 {
                     string thickness = (string)path.Attribute("StrokeThickness");
                     XPen pen = new XPen(((XSolidBrush)stroke).Color, thickness == null ? 1 : double.Parse(thickness, Invariant));
+                    string dashes = (string)path.Attribute("StrokeDashArray");
+                    if (dashes != null)
+                    {
+                        // Both XPS and PDFsharp measure dashes and offset in stroke widths.
+                        pen.DashPattern = Numbers(dashes);
+                        pen.DashOffset = Number(path, "StrokeDashOffset", 0);
+                    }
                     gfx.DrawPath(pen, geometry);
                 }
             }
@@ -265,13 +279,13 @@ namespace PdfSharp.Xps
             }
 
             /// <summary>
-            /// A solid brush from a colour attribute or a SolidColorBrush property element; null
-            /// for none or for other brushes.
+            /// A solid brush from a colour attribute or a SolidColorBrush property element or
+            /// resource; null for none or for other brushes.
             /// </summary>
-            private static XBrush Brush(XElement element, string property)
+            private XBrush Brush(XElement element, string property)
             {
                 string color = (string)element.Attribute(property);
-                if (color == null)
+                if (color == null || color.StartsWith("{StaticResource "))
                 {
                     XElement solid = PropertyElement(element, property, "SolidColorBrush");
                     color = solid == null ? null : (string)solid.Attribute("Color");
@@ -297,7 +311,7 @@ namespace PdfSharp.Xps
             /// <summary>
             /// An attribute's value, or the Matrix of a MatrixTransform property element.
             /// </summary>
-            private static string Property(XElement element, string property)
+            private string Property(XElement element, string property)
             {
                 string value = (string)element.Attribute(property);
                 if (value != null)
@@ -309,10 +323,18 @@ namespace PdfSharp.Xps
             }
 
             /// <summary>
-            /// The element of the given kind inside the property element "Owner.property".
+            /// The element of the given kind inside the property element "Owner.property", or the
+            /// page resource that the attribute "{StaticResource key}" names.
             /// </summary>
-            private static XElement PropertyElement(XElement element, string property, string kind)
+            private XElement PropertyElement(XElement element, string property, string kind)
             {
+                string value = (string)element.Attribute(property);
+                if (value != null && value.StartsWith("{StaticResource "))
+                {
+                    XElement resource;
+                    resources.TryGetValue(value.Substring(16).TrimEnd('}').Trim(), out resource);
+                    return resource != null && resource.Name.LocalName == kind ? resource : null;
+                }
                 XElement propertyElement = element.Elements().FirstOrDefault(e => e.Name.LocalName == element.Name.LocalName + "." + property);
                 return propertyElement == null ? null : propertyElement.Elements().FirstOrDefault(e => e.Name.LocalName == kind);
             }
