@@ -91,7 +91,7 @@ namespace WPSMaker.View.Controller
                 pageLayoutSettings, styleSheet, IsPrinting, darkHighlight));
             pagesManager.tableManagers.Add(new ShieldingGasPurgingGasTableManager(layerVMs, documentSettings,
                 pageLayoutSettings, styleSheet, IsPrinting, darkHighlight));
-            pagesManager.tableManagers.Add(new FurtherInformationTableManager(layerVMs,
+            pagesManager.tableManagers.Add(new FurtherInformationTableManager(layerVMs, documentSettings,
                 pageLayoutSettings, styleSheet, IsPrinting, darkHighlight));
             pagesManager.tableManagers.Add(new WeavingParametersTableManager(layerVMs, pageLayoutSettings, styleSheet, IsPrinting, darkHighlight));
             pagesManager.tableManagers.Add(new HeatTreatmentTableManager(wpsDocumentVM.HeatTreatmentDataVM,

@@ -27,6 +27,8 @@ namespace WPSMaker.View.Controller.TableManager
         /// </summary>
         private IList<LayerVM> layerVMs;
 
+        private DocumentSettings documentSettings;
+
         /// <summary>
         /// Whether the parameter and value columns are used.
         /// </summary>
@@ -43,6 +45,7 @@ namespace WPSMaker.View.Controller.TableManager
         /// </summary>
         public FurtherInformationTableManager(
             IList<LayerVM> layerVMs, 
+            DocumentSettings documentSettings,
             PageLayoutSettings pageLayoutSettings, 
             Dictionary<string, List<StyleInstruction>> styleSheet,
             bool isPrinting,
@@ -52,6 +55,7 @@ namespace WPSMaker.View.Controller.TableManager
             : base(pageLayoutSettings, styleSheet, isPrinting, useDarkFieldHighlightColor)
         {
             this.layerVMs = layerVMs;
+            this.documentSettings = documentSettings;
             // Row 0 holds the table heading and row 1 the column headers, so content starts at
             // grid row 2.
             this.NHeaderRows = 2;
@@ -170,6 +174,10 @@ namespace WPSMaker.View.Controller.TableManager
                             parameterTextUC.EditorProvider = 
                                 new TungstenElectrodeEditorUCProvider(parameterVM, parameterTextUC);
                             cell.CellContent = parameterTextUC;
+                        }
+                        else if (parameterVM.TypeEquals("Gas"))
+                        {
+                            cell.CellContent = new ParameterVMGasMetalTextUC(parameterVM, layerVM.WeldingProcessVM, documentSettings, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center);
                         }
                         else
                         {
