@@ -6,11 +6,15 @@ using System.Drawing;
 using System.Windows.Interop;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Runtime.InteropServices;
 
 namespace WPSMaker.Util
 {
     public class ImageUtil
     {
+        [DllImport("gdi32.dll")]
+        static extern bool DeleteObject(IntPtr hObject);
+
         /// <summary>
         /// Returns null when the file does not exist, so callers must handle a null image.
         /// </summary>
@@ -62,12 +66,20 @@ namespace WPSMaker.Util
 
             if (bitmap != null)
             {
-                // GetHbitmap creates a GDI handle that this call does not release.
-                return Imaging.CreateBitmapSourceFromHBitmap(
-                              bitmap.GetHbitmap(),
-                              IntPtr.Zero,
-                              Int32Rect.Empty,
-                              BitmapSizeOptions.FromEmptyOptions());
+                // GetHbitmap creates a GDI handle, released once the BitmapSource holds a copy.
+                IntPtr hBitmap = bitmap.GetHbitmap();
+                try
+                {
+                    return Imaging.CreateBitmapSourceFromHBitmap(
+                                  hBitmap,
+                                  IntPtr.Zero,
+                                  Int32Rect.Empty,
+                                  BitmapSizeOptions.FromEmptyOptions());
+                }
+                finally
+                {
+                    DeleteObject(hBitmap);
+                }
             }
             return null;
         }
