@@ -37,7 +37,11 @@ namespace WPSMaker.View
             }
             try
             {
-                LogoBitmap = ImageUtil.ConvertToBitmap(ImageUtil.LoadBitmapImage(files[0]));
+                Bitmap bitmap = ImageUtil.ConvertToBitmap(ImageUtil.LoadBitmapImage(files[0]));
+                if (bitmap != null)
+                {
+                    LogoBitmap = bitmap;
+                }
             }
             catch (System.NotSupportedException)
             {
