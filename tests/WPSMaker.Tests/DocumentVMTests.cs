@@ -94,6 +94,30 @@ namespace WPSMaker.Tests
             Assert.Equal("9 - 9", heatInput.Value);
         }
 
+        /// <summary>
+        /// An opened document, a language switch or a template: the view model of the process is
+        /// made when the second electrode already exists.
+        /// </summary>
+        [Fact]
+        public void HeatInputFollowsAnElectrodeThatExistedBeforeTheViewModel()
+        {
+            Func<int> rebuilds;
+            var document = NewDocument(out rebuilds);
+            var layer = document.JointData.Layers[0];
+            WpsDocumentLogic.SetWeldingProcessForLayer(layer, "123", document);
+            WpsDocumentLogic.AddNewElectrode(layer, document);
+            var process = LayerVM(document, layer).WeldingProcessVM;
+            ModelTreeHelper.GetParameterVMForName("123", new ThermalEfficiencySettingsVM(document.ThermalEfficiencySettings, document).ParameterVMs).Value = "1";
+            Electrical(process, 0, "WeldingCurrent").Value = "200";
+            Electrical(process, 0, "WeldingVoltage").Value = "30";
+            Electrical(process, 0, "TravelSpeed").Value = "40";
+
+            Electrical(process, 1, "WeldingCurrent").Value = "100";
+            Electrical(process, 1, "WeldingVoltage").Value = "20";
+
+            Assert.Equal("12 - 12", ModelTreeHelper.GetParameterVMForName("HeatInput", process.ParameterVMs).Value);
+        }
+
         [Fact]
         public void ValueSetThroughParameterVMLandsInTheDocumentAndBadTextIsRefused()
         {

@@ -94,9 +94,9 @@ namespace WPSMaker.ViewModel
         /// </summary>
         private void RegisterElectricalParametersEventHandler()
         {
-            ParameterGroupVM electricalParameter = ModelTreeHelper.FindParameterGroupVMByName("ElectricalParameters", this.ParameterGroupVMs);
+            var electricalParameters = ModelTreeHelper.FindAllParameterGroupVMsByName("ElectricalParameters", this.ParameterGroupVMs);
             var manualElectricalParameters = ModelTreeHelper.FindAllParameterGroupVMsByName("ManualElectricalParameters", this.ParameterGroupVMs);
-            if (electricalParameter != null)
+            foreach (var electricalParameter in electricalParameters)
             {
                 foreach (ParameterVM parameter in electricalParameter.ParameterVMs)
                 {
