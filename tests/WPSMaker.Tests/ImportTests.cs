@@ -87,6 +87,8 @@ namespace WPSMaker.Tests
                 Assert.Equal("Hall 3", P("CustomTextField1", doc.WeldData.Parameters).Value);
                 Assert.Equal("100", P("PreheatTemperature", doc.WeldData.Parameters).Value);
                 Assert.Equal("Checked", doc.JointData.Remark.RichXAMLText);
+                // Counts as filled when empty fields are hidden.
+                Assert.Equal(7, doc.JointData.Remark.RichTextLength);
                 Assert.Equal(new object[] { 600.0 }, P("HoldTemperature", doc.HeatTreatmentData.Parameters).Values);
                 Assert.Equal("K/h", P("HeatingRate", doc.HeatTreatmentData.Parameters).Unit);
 

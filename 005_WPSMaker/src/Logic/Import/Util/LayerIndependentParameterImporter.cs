@@ -78,6 +78,7 @@ namespace WPSMaker.Logic.Import.Util
                 // The legacy remark text goes straight into the XAML text property without
                 // conversion. A missing "Bemerkung" element throws and is logged.
                 importedWpsDocument.JointData.Remark.RichXAMLText = wpsDocumentXml.Element("Bemerkung").Value;
+                importedWpsDocument.JointData.Remark.RichTextLength = importedWpsDocument.JointData.Remark.RichXAMLText.Length;
             }
             catch (Exception ex)
             {
