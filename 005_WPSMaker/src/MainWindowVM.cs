@@ -682,16 +682,20 @@ namespace WPSMaker
                       {
                           // FilePath and WasSaved are pointed at the user template for one Save,
                           // which then writes there without a dialog. Both are restored
-                          // afterwards, even when Save fails. Because Save clears the dirty flag,
-                          // the document is afterwards marked unchanged although its own file was
-                          // not written.
+                          // afterwards, even when Save fails, and so is the dirty flag Save
+                          // clears, since the document's own file was not written.
                           string fileBeforPath = this.WpsDocumentVM.FilePath;
                           bool wasSavedBefore = this.WpsDocumentVM.WasSaved;
+                          bool wasDirtyBefore = this.wpsDocument.IsDirty;
                           this.WpsDocumentVM.FilePath = ResourceValues.DocumentTemplates.USER_FILE_PATH;
                           this.WpsDocumentVM.WasSaved = true;
                           this.Save();
                           this.WpsDocumentVM.FilePath = fileBeforPath;
                           this.WpsDocumentVM.WasSaved = wasSavedBefore;
+                          if (wasDirtyBefore)
+                          {
+                              this.wpsDocument.MakeDirty();
+                          }
                       }
                   }));
             }
