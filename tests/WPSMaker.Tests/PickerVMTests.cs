@@ -115,6 +115,21 @@ namespace WPSMaker.Tests
         }
 
         [Fact]
+        public void FillerMetalPickerClosedWithoutAChoiceLeavesTheValuesAlone()
+        {
+            var fillerMetal = InProcess("FillerMetal", "FillerMetal");
+            fillerMetal.Value = "ISO 14343-A G 22 9 3 N L 1.4462";
+            InProcess("FillerMetal", "Brandname").Value = "NW 2209";
+            InProcess("FillerMetal", "Manufacturer").Value = "Nordweld";
+
+            new FillerMetalDialogVM(fillerMetal, mag, document.DocumentSettings.FillerMetalDialog).TerminateCmd.Execute(null);
+
+            Assert.Equal("ISO 14343-A G 22 9 3 N L 1.4462", fillerMetal.Value);
+            Assert.Equal("NW 2209", InProcess("FillerMetal", "Brandname").Value);
+            Assert.Equal("Nordweld", InProcess("FillerMetal", "Manufacturer").Value);
+        }
+
+        [Fact]
         public void GasPickerOffersTheGroupsOfTheProcessOrThePurgingGases()
         {
             var vm = ShieldingGasDialog();

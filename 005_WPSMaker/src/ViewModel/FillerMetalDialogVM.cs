@@ -211,6 +211,12 @@ namespace WPSMaker.ViewModel
                                                                                     weldingProcessVM.
                                                                                         ParameterGroupVMs);
 
+                                                                            // Opened and closed without a choice or an edit:
+                                                                            // nothing changes.
+                                                                            if (resultFillerMetal == null && resultText == metalParameterVM.Value)
+                                                                            {
+                                                                                return;
+                                                                            }
                                                                             metalParameterVM.Value = resultText;
 
                                                                             // The free text counts as unchanged only if it
