@@ -72,5 +72,21 @@ namespace WPSMaker.Tests
             Assert.True(list.IsDirty);
             Assert.Equal(new[] { "", "", "", "", "", "" }, list.Save()[0]);
         }
+
+        /// <summary>
+        /// The blank row of a new user.csv and a row added after a save (which clears IsDirty).
+        /// </summary>
+        [Fact]
+        public void EditOfABlankOrAddedRowMarksTheTableDirty()
+        {
+            var list = new FillerMetalListVM(new List<List<string>>());
+            ((FillerMetalVM)list.List[0]).FillerMetalNameHeader = "G3Si1";
+            Assert.True(list.IsDirty);
+
+            list.AddRowCmd.Execute(0);
+            list.IsDirty = false;
+            ((FillerMetalVM)list.List[0]).FillerMetalNameHeader = "G4Si1";
+            Assert.True(list.IsDirty);
+        }
     }
 }

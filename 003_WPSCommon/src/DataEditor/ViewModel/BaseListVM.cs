@@ -1,4 +1,5 @@
 using System.Collections.ObjectModel;
+using System.ComponentModel;
 using WPSCommon.Util;
 using WPSCommon.Util.Localization;
 
@@ -26,6 +27,16 @@ namespace WPSCommon.DataEditor.ViewModel
         public BaseListVM()
         {
             List = new ObservableCollection<object>();
+            // Every row, loaded, blank or added, marks the table changed when edited.
+            List.CollectionChanged += (s, e) =>
+            {
+                if (e.NewItems == null)
+                    return;
+                foreach (INotifyPropertyChanged row in e.NewItems)
+                {
+                    row.PropertyChanged += (r, p) => { IsDirty = true; };
+                }
+            };
         }
 
         public void ClearRows()

@@ -8,8 +8,7 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
         public BaseMetalDataListVM(List<List<string>> dataRows)
             : base()
         {
-            // An empty file still gets one blank row to edit; that row has no change handler
-            // attached.
+            // An empty file still gets one blank row to edit.
             if (dataRows.Count == 0)
             {
                 List.Add(new BaseMetalDataVM());
@@ -28,8 +27,6 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
                     Group = dataRows[i][0],
                     TypeOfBaseMetal = dataRows[i][1]
                 });
-
-                ((BaseMetalDataVM)List[i]).PropertyChanged += (e, s) => { IsDirty = true; };
             }
         }
 

@@ -13,8 +13,7 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
         /// </summary>
         public BaseMetalListVM(List<List<string>> dataRows)
         {
-            // An empty source still gets one blank row so the table has something to edit. That
-            // row is added outside the loop below, so no change handler is attached to it here.
+            // An empty source still gets one blank row so the table has something to edit.
             if (dataRows.Count == 0)
                 this.List.Add(new BaseMetalVM());
 
@@ -34,11 +33,6 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
 							BaseMetalNumberHeader = dataRows[i][3],
                             BaseMetalMaterialHeader = dataRows[i][4]
                         });
-				((BaseMetalVM)this.List[i]).PropertyChanged += (e, s) =>
-				{
-					// Any property change on a loaded row marks the whole table as changed.
-					this.IsDirty = true;
-				};
             }
         }
         #endregion

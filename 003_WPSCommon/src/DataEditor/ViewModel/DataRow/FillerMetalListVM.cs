@@ -13,8 +13,7 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
         /// </summary>
         public FillerMetalListVM(List<List<string>> dataRows)
         {
-            // An empty source yields one blank row to edit. That row is added before the loop and
-            // gets no change handler here.
+            // An empty source yields one blank row to edit.
             if (dataRows.Count == 0)
                 this.List.Add(new FillerMetalVM());
 
@@ -34,11 +33,6 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
                             FillerMetalNumberHeader = dataRows[i][4],
                             FillerMetalMaterialHeader = dataRows[i][5]
                         });
-				((FillerMetalVM)this.List[i]).PropertyChanged += (e, s) =>
-				{
-					// An edit to any field of a loaded row sets the table's changed flag.
-					this.IsDirty = true;
-				};
             }
         }
         #endregion

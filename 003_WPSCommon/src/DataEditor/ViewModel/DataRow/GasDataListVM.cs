@@ -13,8 +13,7 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
         /// </summary>
         public GasDataListVM(List<List<string>> dataRows)
         {
-            // An empty source yields one blank row to edit. It is added before the loop, so no
-            // change handler is attached to it here.
+            // An empty source yields one blank row to edit.
             if (dataRows.Count == 0)
                 this.List.Add(new GasDataVM());
 
@@ -41,11 +40,6 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
                             NO = dataRows[i][8],
                             Prozesse = dataRows[i][9]
                         });
-				((GasDataVM)this.List[i]).PropertyChanged += (e, s) =>
-				{
-					// An edit to any field of a loaded row marks the table as changed.
-					this.IsDirty = true;
-				};
             }
         }
         #endregion

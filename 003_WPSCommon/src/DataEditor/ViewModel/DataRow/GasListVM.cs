@@ -36,10 +36,6 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
                             GasN2Header = dataRows[i][10],
                             GasNOHeader = dataRows[i][11]
                         });
-                ((GasVM)this.List[i]).PropertyChanged += (e, s) =>
-                {
-                    this.IsDirty = true;
-                };
             }
         }
         #endregion
