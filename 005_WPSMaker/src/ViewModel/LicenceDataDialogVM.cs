@@ -130,6 +130,9 @@ namespace WPSMaker.ViewModel
                 {
                     _removeLicenceCmd = new RelayCommand<string>((param) =>
                     {
+                        lv.QlmLicense.StoreKeys(string.Empty, string.Empty);
+                        LicenseKey = string.Empty;
+                        ComputerKey = string.Empty;
                     });
                 }
                 return _removeLicenceCmd;
