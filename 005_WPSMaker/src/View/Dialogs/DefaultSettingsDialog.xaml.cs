@@ -1,4 +1,5 @@
 using System.Windows;
+using System.Windows.Data;
 
 namespace WPSMaker.View.Dialogs
 {
@@ -7,7 +8,16 @@ namespace WPSMaker.View.Dialogs
         public DefaultSettingsDialog(ViewModel.WpsMakerSettingsVM wpsMakerSettingsVM)
         {
             InitializeComponent();
-            DataContext = new ViewModel.DefaultSettingsDialogVM(wpsMakerSettingsVM);
+            ViewModel.DefaultSettingsDialogVM defaultSettingsDialogVM = new ViewModel.DefaultSettingsDialogVM(wpsMakerSettingsVM);
+            DataContext = defaultSettingsDialogVM;
+            // The label of each row is the parameter's default label, which the user may set: the
+            // details table lists an MSG pulse parameter only when it has a label.
+            foreach (ViewModel.ParameterVM parameterVM in defaultSettingsDialogVM.MSGPulseParameters)
+            {
+                ParameterVMSettableLabelWithDefaultValueEditor editor = new ParameterVMSettableLabelWithDefaultValueEditor(parameterVM, parameterVM.DefaultCustomLabel);
+                editor.SetBinding(ParameterVMSettableLabelWithDefaultValueEditor.LabelProperty, new Binding("DefaultCustomLabel") { Source = parameterVM, Mode = BindingMode.TwoWay });
+                MSGPulseParametersStackPanel.Children.Add(editor);
+            }
         }
     }
 }
