@@ -8,6 +8,8 @@ using WPSMaker.Domain.JointDesign.Design;
 using WW.Cad.Drawing;
 using WW.Cad.IO;
 using WW.Cad.Model;
+using WW.Cad.Model.Entities;
+using WW.Cad.Model.Tables;
 using WW.Math;
 using Xunit;
 using static WPSMaker.Tests.ProgramFixture;
@@ -77,6 +79,25 @@ namespace WPSMaker.Tests
             Assert.True(drawing.Corner2.X >= box.Corner2.X - 1e-6 && drawing.Corner2.Y >= box.Corner2.Y - 1e-6);
             double[] jd = Bounds(drawing.DrawingJDDxf);
             Assert.True(jd[0] <= drawing.Corner1.X + 1e-6 && jd[2] >= drawing.Corner2.X - 1e-6);
+        }
+
+        [Fact]
+        public void ArcIsDrawnAtTheRadiusItIsDimensionedWith()
+        {
+            DesignBase design = DesignBase.CreateDesign(DesignType.ButtWeld);
+            design.SetDefaultComponent(ComponentType.U, 1);
+            design.SetDefaultComponent(ComponentType.U, 2);
+
+            foreach (DxfBlock block in design.GetDxf(true).Blocks)
+            {
+                var outline = block.Entities.OfType<DxfLwPolyline>().Single(p => p.Vertices.Any(v => v.Bulge != 0));
+                int i = outline.Vertices.FindIndex(v => v.Bulge != 0);
+                Point2D a = outline.Vertices[i].Position, b = outline.Vertices[i + 1].Position;
+                double bulge = Math.Abs(outline.Vertices[i].Bulge), chord = Math.Sqrt((b.X - a.X) * (b.X - a.X) + (b.Y - a.Y) * (b.Y - a.Y));
+                var dimension = block.Entities.OfType<DxfDimension.Radial>().Single();
+                Point3D c = dimension.Center, r = dimension.ArcLineIntersectionPoint;
+                Assert.Equal(Math.Sqrt((r.X - c.X) * (r.X - c.X) + (r.Y - c.Y) * (r.Y - c.Y)), chord * (1 + bulge * bulge) / (4 * bulge), 4);
+            }
         }
     }
 }

@@ -215,11 +215,11 @@ namespace WPSMaker.Domain.JointDesign.Component {
                 polyline.Vertices.Add(new Vertex(topHorizontalLine.Beginning, 0));
             }
 
-            // The bulge is a quarter of the swept angle, which gives the DXF bulge tan(θ/4) for
-            // small angles; the sign of the difference follows the clockwise direction of the arc.
-            polyline.Vertices.Add(new Vertex(topArc.End, (topArc.BeginningAngle - topArc.EndAngle) / 4));
+            // The bulge is tan(θ/4) of the swept angle θ; the sign of the difference follows the
+            // clockwise direction of the arc.
+            polyline.Vertices.Add(new Vertex(topArc.End, Math.Tan((topArc.BeginningAngle - topArc.EndAngle) / 4)));
             polyline.Vertices.Add(new Vertex(body.Beginning, 0));
-            polyline.Vertices.Add(new Vertex(body.End, (bottomArc.EndAngle - bottomArc.BeginningAngle) / 4));
+            polyline.Vertices.Add(new Vertex(body.End, Math.Tan((bottomArc.EndAngle - bottomArc.BeginningAngle) / 4)));
             polyline.Vertices.Add(new Vertex(bottomArc.End, 0));
             if (bottomTransitionLine) {
                 polyline.Vertices.Add(new Vertex(bottomHorizontalLine.Beginning, 0));

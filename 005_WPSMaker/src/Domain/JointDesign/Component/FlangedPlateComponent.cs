@@ -79,13 +79,12 @@ namespace WPSMaker.Domain.JointDesign.Component
             // LeftExtensionLineLength.
             PointF leftMostPoint = new PointF(lowerArc.End.X - this.LeftExtensionLineLength, lowerArc.End.Y);
             plateOutlinePolyLine.Vertices.Add(new Vertex(leftMostPoint, 0));
-            // The bulge is tan(sweep/4), here π/8 for the quarter turn. The code passes the angle
-            // itself, which is close to tan(π/8) but not equal.
-            plateOutlinePolyLine.Vertices.Add(new Vertex(lowerArc.End, (lowerArc.BeginningAngle - lowerArc.EndAngle) / 4));
+            // The bulge is tan(sweep/4), here tan(π/8) for the quarter turn.
+            plateOutlinePolyLine.Vertices.Add(new Vertex(lowerArc.End, Math.Tan((lowerArc.BeginningAngle - lowerArc.EndAngle) / 4)));
             plateOutlinePolyLine.Vertices.Add(new Vertex(lowerArc.Beginning, 0));
             // The upper arc is traversed in the opposite direction from the lower one, so its
             // bulge has the opposite sign and the outline stays continuous.
-            plateOutlinePolyLine.Vertices.Add(new Vertex(upperArc.Beginning, (upperArc.EndAngle - upperArc.BeginningAngle) / 4));
+            plateOutlinePolyLine.Vertices.Add(new Vertex(upperArc.Beginning, Math.Tan((upperArc.EndAngle - upperArc.BeginningAngle) / 4)));
             plateOutlinePolyLine.Vertices.Add(new Vertex(upperArc.End, 0));
             plateOutlinePolyLine.Vertices.Add(new Vertex(new PointF(leftMostPoint.X, leftMostPoint.Y - this.Thickness), 0));
             this.segments.Add(plateOutlinePolyLine);

@@ -127,9 +127,9 @@ namespace WPSMaker.Domain.JointDesign.Component {
                 polyline.Vertices.Add(new Vertex(topHorizontalLine.Beginning, 0));
             }
 
-            // The bulge of a quarter of the swept angle gives the arc between the top end of the
-            // groove and the top of the face.
-            polyline.Vertices.Add(new Vertex(topArc.End, (topArc.BeginningAngle - topArc.EndAngle) / 4));
+            // The bulge, the tangent of a quarter of the swept angle, gives the arc between the top
+            // end of the groove and the top of the face.
+            polyline.Vertices.Add(new Vertex(topArc.End, Math.Tan((topArc.BeginningAngle - topArc.EndAngle) / 4)));
             polyline.Vertices.Add(new Vertex(body.Beginning, 0));
             polyline.Vertices.Add(new Vertex(body.End, 0));
             polyline.Vertices.Add(new Vertex(bottomHorizontalLine.End, 0));
