@@ -1,10 +1,12 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using WPSMaker.Domain;
 using WPSMaker.Domain.JointDesign;
 using WPSMaker.Domain.JointDesign.Component;
 using WPSMaker.Domain.JointDesign.Design;
+using WPSMaker.Logic;
 using WW.Cad.Drawing;
 using WW.Cad.IO;
 using WW.Cad.Model;
@@ -97,6 +99,50 @@ namespace WPSMaker.Tests
                 var dimension = block.Entities.OfType<DxfDimension.Radial>().Single();
                 Point3D c = dimension.Center, r = dimension.ArcLineIntersectionPoint;
                 Assert.Equal(Math.Sqrt((r.X - c.X) * (r.X - c.X) + (r.Y - c.Y) * (r.Y - c.Y)), chord * (1 + bulge * bulge) / (4 * bulge), 4);
+            }
+        }
+    }
+
+    /// <summary>Saves and opens a document, so it runs with the program's metadata.</summary>
+    [Collection("Program")]
+    public class FilletWeldPlateOrientationTests
+    {
+        /// <summary>The middle of the plate (part 1) as drawn.</summary>
+        private static double PlateMiddle(JointDrawing drawing)
+        {
+            var vertices = drawing.DrawingJDDxf.Blocks["PlateComponent1"].Entities.OfType<DxfLwPolyline>().Single().Vertices;
+            return (vertices.Min(v => v.Position.X) + vertices.Max(v => v.Position.X)) / 2;
+        }
+
+        [Fact]
+        public void PlateOrientationPlacesThePlateAndSurvivesOpeningTheDocument()
+        {
+            WpsDocument doc = WpsDocumentLogic.CreateNew();
+            JointDrawing drawing = doc.JointData.JointDrawing;
+            var design = (FilletWeldDesign)DesignBase.CreateDesign(DesignType.FilletWeld);
+            design.SetDefaultComponent(ComponentType.Y, 2);
+            drawing.Design = design;
+            var middle = new Dictionary<FilletWeldPlateOrientation, double>();
+            // Left comes last and is saved.
+            foreach (FilletWeldPlateOrientation orientation in new[] { FilletWeldPlateOrientation.Centered, FilletWeldPlateOrientation.Right, FilletWeldPlateOrientation.Left })
+            {
+                // SelectPlateOrientationCmd, then the dialog's OnDataChanged.
+                design.PlateOrientation = orientation;
+                drawing.UpdateDrawingDxf();
+                middle[orientation] = PlateMiddle(drawing);
+            }
+            Assert.True(middle[FilletWeldPlateOrientation.Left] < middle[FilletWeldPlateOrientation.Centered]);
+            Assert.True(middle[FilletWeldPlateOrientation.Right] > middle[FilletWeldPlateOrientation.Centered]);
+
+            using (var files = new Installed())
+            {
+                string path = files.Keep(TempFile(".wpsx"));
+                WpsDocumentLogic.Save(doc, path);
+                JointDrawing opened = WpsDocumentLogic.Load(path).JointData.JointDrawing;
+                // Opening the document makes the drawing again (JointDrawingVM).
+                opened.UpdateDrawingDxf();
+
+                Assert.Equal(middle[FilletWeldPlateOrientation.Left], PlateMiddle(opened), 6);
             }
         }
     }

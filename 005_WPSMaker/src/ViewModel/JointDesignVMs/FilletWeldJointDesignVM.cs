@@ -30,9 +30,6 @@ namespace WPSMaker.ViewModel.JointDesignVMs
         public FilletWeldJointDesignVM(FilletWeldDesign design)
             : base(design)
         {
-            // Opening this screen always resets the design's orientation to Centered, overwriting
-            // any saved value.
-            design.PlateOrientation = FilletWeldPlateOrientation.Centered;
         }
 
         #endregion

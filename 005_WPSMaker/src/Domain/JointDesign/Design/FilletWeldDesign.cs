@@ -248,6 +248,13 @@ namespace WPSMaker.Domain.JointDesign.Design
         protected override void SetComponentTransformations()
         {
             base.SetComponentTransformations();
+            // The plate reaches out to the left of part 2 (all of its length left of the origin),
+            // to the right, or centred on it.
+            if (Component1 != null)
+            {
+                ((PlateComponent)Component1).Alignment = PlateOrientation == FilletWeldPlateOrientation.Left ? 1
+                    : PlateOrientation == FilletWeldPlateOrientation.Right ? 0 : 0.5f;
+            }
             var dx = 0.0;
             var dy = 0.0;
             // Part 2 is turned by Angle less 180 degrees, so that a right angle stands it on the
