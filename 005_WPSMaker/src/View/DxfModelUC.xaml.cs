@@ -155,7 +155,7 @@ namespace WPSMaker.View
             transform.Children.Add(new ScaleTransform(PreviewScaling, PreviewScaling));
             // WPF turns clockwise on the screen.
             transform.Children.Add(new RotateTransform(-PreviewRotation * 180 / Math.PI));
-            DrawingCanvas.RenderTransform = transform;
+            DrawingCanvas.RenderTransform = SegmentCanvas.RenderTransform = transform;
         }
 
         #region Drawing
@@ -659,7 +659,7 @@ namespace WPSMaker.View
             {
                 return;
             }
-            Point click = e.GetPosition(Root);
+            Point click = e.GetPosition(SegmentCanvas);
             var segments = new List<WeldBuildupSegment>(WBSegments ?? new List<WeldBuildupSegment>());
             switch (WBEditMode)
             {
@@ -711,7 +711,7 @@ namespace WPSMaker.View
         {
             if (dragSegment >= 0)
             {
-                dragPoints[dragPoint] = e.GetPosition(Root);
+                dragPoints[dragPoint] = e.GetPosition(SegmentCanvas);
                 RedrawSegments();
             }
         }
