@@ -43,7 +43,7 @@ namespace WPSMaker.ViewModel
         private bool AskDeleteWeldBuildup()
         {
             bool delete = true;
-            if (JointDrawingVM.WBSegments.Count > 0 || JointDrawingVM.DrawingWBBmp != null || JointDrawingVM.DrawingJDDxf != null)
+            if (JointDrawingVM.WBSegments.Count > 0 || JointDrawingVM.DrawingWBBmp != null || JointDrawingVM.DrawingWBDxf != null)
             {
                 UniformMessageDialog dialog = new UniformMessageDialog(
                     "dlg.wb.AskDeleteWeldBuildup",
