@@ -29,7 +29,7 @@ namespace WPSMaker.Domain.JointDesign.Design
             new Tuple<ComponentType, ComponentType>(ComponentType.Plate, ComponentType.U),
             new Tuple<ComponentType, ComponentType>(ComponentType.Plate, ComponentType.DU),
         };
-        private FilletWeldPlateOrientation plateOrientation;
+        private FilletWeldPlateOrientation plateOrientation = FilletWeldPlateOrientation.Centered;
 
         public FilletWeldDesign()
             : base(DesignType.FilletWeld)
