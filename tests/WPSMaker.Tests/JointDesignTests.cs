@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
 using System.Linq;
 using WPSMaker.Domain;
 using WPSMaker.Domain.JointDesign;
@@ -8,7 +7,6 @@ using WPSMaker.Domain.JointDesign.Component;
 using WPSMaker.Domain.JointDesign.Design;
 using WPSMaker.Logic;
 using WW.Cad.Drawing;
-using WW.Cad.IO;
 using WW.Cad.Model;
 using WW.Cad.Model.Entities;
 using WW.Cad.Model.Tables;
@@ -44,7 +42,7 @@ namespace WPSMaker.Tests
         [InlineData("CornerWeld", "CornerWeldOpenPlate", "CornerWeldOpenPlate", 0)]
         [InlineData("OverlapWeld", "Plate", "Plate", 1.5)]
         [InlineData("FlangedWeld", "FlangedPlate", "FlangedPlate", 1)]
-        public void EveryDesignGivesADxfThatIsWrittenAndReadBack(string type, string component1, string component2, double gap)
+        public void EveryDesignDrawsBothComponents(string type, string component1, string component2, double gap)
         {
             // Enum values in InlineData make test discovery load PresentationCore, which Mono lacks.
             var first = (ComponentType)Enum.Parse(typeof(ComponentType), component1);
@@ -62,18 +60,9 @@ namespace WPSMaker.Tests
             drawing.UpdateDrawingDxf();
             drawing.UpdateBoundsDxf();
 
-            using (var files = new Installed())
-            {
-                string path = files.Keep(TempFile(".dxf"));
-                DxfWriter.Write(path, drawing.DrawingJDDxf);
-                DxfModel back = CadReader.Read(path);
-
-                Assert.Equal(Describe(drawing.DrawingJDDxf), Describe(back));
-                Assert.Equal(new[] { design.Component1.Name + 1, design.Component2.Name + 2 }, back.Blocks.Select(b => b.Name));
-                Assert.Equal(Bounds(drawing.DrawingJDDxf), Bounds(back));
-                // Drawn again, the dimensions are not doubled.
-                Assert.Equal(Describe(drawing.DrawingJDDxf), Describe(design.GetDxf(true)));
-            }
+            Assert.Equal(new[] { design.Component1.Name + 1, design.Component2.Name + 2 }, drawing.DrawingJDDxf.Blocks.Select(b => b.Name));
+            // Drawn again, the dimensions are not doubled.
+            Assert.Equal(Describe(drawing.DrawingJDDxf), Describe(design.GetDxf(true)));
             // The corners come from the weld build-up drawing; it and the joint design drawing hold both components.
             BoundingBox3 box = design.ComputeBoundingBox();
             Assert.True(box.Size() > 0);

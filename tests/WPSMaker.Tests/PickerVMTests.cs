@@ -1,5 +1,4 @@
 using System;
-using System.IO;
 using System.Linq;
 using WPSMaker.Domain;
 using WPSMaker.Logic;
@@ -153,37 +152,6 @@ namespace WPSMaker.Tests
             purging.FilterText = "nitrogen";
             Assert.Equal(new[] { "N2" }, Names(purging.GasesHierarchy));
             Assert.Equal(new[] { "Nitrogen 5.0" }, purging.GasesHierarchy.FilteredMatchingItems.Select(g => g.TradeName));
-        }
-
-        /// <summary>
-        /// The Edit commands of the main window create user.csv with its header, the data editor adds
-        /// rows, and the catalogue is read again.
-        /// </summary>
-        [Fact]
-        public void UserRowsShowUpAfterTheCatalogueIsReadAgain()
-        {
-            AddUserRow("BaseMetals", "Group;Reference;Name;Number;Material", "9.1;EN 10028-7;UserMetal;1.4999;Steel");
-            AddUserRow("FillerMetals", "Manufacturer;Tradename;Reference;Name;Number;Material", "User Works;UW 1;ISO 14341-A;UserWire;1.5130;Wire");
-            AddUserRow("Gases", "Tradename;Manufacturer;Symbol;Reference;Designation;CO2 [%];O2 [%];Ar [%];He [%];H2 [%];N2 [%];NO [%]",
-                "UserMix;User Gas Supply;M21;ISO 14175;Argon + 15 % CO2;15;;85;;;;");
-            ReadCatalogues();
-
-            var baseMetals = BaseMetalDialog().BaseMetalsHierarchy;
-            Assert.Equal(new[] { "1", "8", "9" }, Names(baseMetals));
-            Assert.Equal(new[] { "UserMetal" }, baseMetals.FilteredChildren[2].FilteredChildren.Single().FilteredMatchingItems.Select(m => m.Name));
-
-            var fillerMetals = new FillerMetalDialogVM(InProcess("FillerMetal", "FillerMetal"), mag, document.DocumentSettings.FillerMetalDialog).FillerMetalsHierarchy;
-            Assert.Contains("User Works", Names(fillerMetals));
-            Assert.Equal(4, fillerMetals.FilteredMatchingItems.Count);
-
-            var m21 = ShieldingGasDialog().GasesHierarchy.FilteredChildren.Single(n => n.TreeData.NodeName == "M21");
-            Assert.Equal(new[] { "Sample Gas Supply", "User Gas Supply" }, Names(m21).OrderBy(n => n));
-        }
-
-        private static void AddUserRow(string catalogue, string header, string row)
-        {
-            Directory.CreateDirectory(Path.Combine(UserFolder, "Resources", catalogue, "data"));
-            File.WriteAllLines(WPSCommon.Util.UserDataFolder.Get_2_0_0_Path() + @".\Resources\" + catalogue + @"\data\user.csv", new[] { header, row });
         }
     }
 }

@@ -3,7 +3,6 @@ using System.IO;
 using System.Linq;
 using WPSMaker.Domain;
 using WPSMaker.Logic;
-using WPSMaker.Model;
 using WPSMaker.Util;
 using WPSMaker.ViewModel;
 using Xunit;
