@@ -66,8 +66,8 @@ namespace WPSCommon.DataEditor.ViewModel
                     //ask to save before closing the window
                     if (ListVM != null && ListVM.IsDirty)
                     {
-                        // Save writes the file and then lets the close go ahead; Cancel keeps the
-                        // window open; any other result closes it without saving.
+                        // Save writes the file and lets the close go ahead only if the write succeeded;
+                        // Cancel keeps the window open; any other result closes it without saving.
                         UnsavedChangesDialog unsavedDiag = new UnsavedChangesDialog(path);
                         unsavedDiag.Owner = System.Windows.Application.Current.MainWindow;
                         unsavedDiag.ShowDialog();
@@ -75,6 +75,10 @@ namespace WPSCommon.DataEditor.ViewModel
                         if (unsavedDiag.Result == UnsavedChangesDialogResult.Save)
                         {
                             SaveFile();
+                            if (ListVM.IsDirty)
+                            {
+                                param.Cancel = true;
+                            }
                         }
                         else if (unsavedDiag.Result == UnsavedChangesDialogResult.Cancel)
                         {
@@ -215,6 +219,11 @@ namespace WPSCommon.DataEditor.ViewModel
                 {
                     ListVM = new DataRow.FillerMetalListVM(dataRows);
                 }
+                else
+                {
+                    ListVM = null;
+                    throw new FormatException();
+                }
             }
             catch (FormatException e)
             {
@@ -244,9 +253,8 @@ namespace WPSCommon.DataEditor.ViewModel
                         //write empty line
                         dataRows[i] = new List<string>();
 
-                        // Adds one null entry per header column to the end of the row list, and
-                        // these are themselves visited later in this loop.
-                        CSVParsing.DecomposeLine(currentCsvFirstLine).ForEach(j => dataRows.Add(null));
+                        // Fills the row with one empty cell per header column.
+                        CSVParsing.DecomposeLine(currentCsvFirstLine).ForEach(j => dataRows[i].Add(string.Empty));
                     }
                     // Rows whose cells are all blank are left out of the file.
                     if (!dataRows[i].All(s => String.IsNullOrWhiteSpace(s)))
