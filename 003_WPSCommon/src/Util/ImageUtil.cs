@@ -2,6 +2,7 @@ using System;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Runtime.InteropServices;
 using System.Windows;
 using System.Windows.Interop;
 using System.Windows.Media.Imaging;
@@ -18,7 +19,10 @@ namespace WPSCommon.Util
             using ( var ms = new MemoryStream ( imageBytes, 0, imageBytes.Length ) )
             {
                 ms.Write ( imageBytes, 0, imageBytes.Length );
-                return new System.Drawing.Bitmap ( ms );
+                using ( var streamBitmap = new System.Drawing.Bitmap ( ms ) )
+                {
+                    return new System.Drawing.Bitmap ( streamBitmap );
+                }
             }
         }
 
@@ -60,15 +64,31 @@ namespace WPSCommon.Util
 
         /****************************************************************************/
 
+        [DllImport ( "gdi32.dll" )]
+        [return: MarshalAs ( UnmanagedType.Bool )]
+        private static extern bool DeleteObject ( IntPtr hObject );
+
         public static BitmapSource ConvertFromBitmap ( Bitmap bitmap )
         {
-            return bitmap == null ? null :
-                Imaging.CreateBitmapSourceFromHBitmap (
-                    bitmap.GetHbitmap (),
+            if ( bitmap == null )
+            {
+                return null;
+            }
+
+            var hBitmap = bitmap.GetHbitmap ();
+            try
+            {
+                return Imaging.CreateBitmapSourceFromHBitmap (
+                    hBitmap,
                     IntPtr.Zero,
                     Int32Rect.Empty,
                     BitmapSizeOptions.FromEmptyOptions ()
                 );
+            }
+            finally
+            {
+                DeleteObject ( hBitmap );
+            }
         }
 
         /****************************************************************************/
