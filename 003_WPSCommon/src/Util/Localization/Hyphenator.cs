@@ -49,16 +49,17 @@ namespace WPSCommon.Util.Localization
             get
             {
                 // With no breakpoint left, the rest of the text is one unbreakable piece and is
-                // appended whole.
-                if (nextBreakpointType == BreakpointType.NONE)
-                    return AppendalValidState.WAY_TOO_LONG;
+                // measured whole.
+                string fragment = nextBreakpointType == BreakpointType.NONE
+                    ? annotatedSource
+                    : annotatedSource.Substring(0, idx);
 
-                if (MeasureStringWidth(currLine.ToString() + annotatedSource.Substring(0, idx)) < maxWidth)
+                if (MeasureStringWidth(currLine.ToString() + fragment) < maxWidth)
                     return AppendalValidState.SHORT_ENOUGH;
 
                 // A break here would not help, because the fragment is too wide even at the start
                 // of a fresh line.
-                if (MeasureStringWidth(annotatedSource.Substring(0, idx)) >= maxWidth)
+                if (MeasureStringWidth(fragment) >= maxWidth)
                     return AppendalValidState.WAY_TOO_LONG;
 
                 return AppendalValidState.TOO_LONG;
