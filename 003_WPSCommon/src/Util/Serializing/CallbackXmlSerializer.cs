@@ -1,4 +1,6 @@
 using System;
+using System.IO;
+using System.Xml;
 using System.Xml.Serialization;
 
 namespace WPSCommon.Util.Serializing
@@ -25,6 +27,26 @@ namespace WPSCommon.Util.Serializing
         protected override object Deserialize(XmlSerializationReader reader)
         {
             object o = base.Deserialize(reader);
+            IXmlDeserializationCallback callback = o as IXmlDeserializationCallback;
+            if (callback != null)
+                callback.OnXmlDeserialization(this);
+            return o;
+        }
+
+        public new object Deserialize(Stream stream) { return NotifyDeserialized(base.Deserialize(stream)); }
+
+        public new object Deserialize(TextReader textReader) { return NotifyDeserialized(base.Deserialize(textReader)); }
+
+        public new object Deserialize(XmlReader xmlReader) { return NotifyDeserialized(base.Deserialize(xmlReader)); }
+
+        public new object Deserialize(XmlReader xmlReader, string encodingStyle) { return NotifyDeserialized(base.Deserialize(xmlReader, encodingStyle)); }
+
+        public new object Deserialize(XmlReader xmlReader, XmlDeserializationEvents events) { return NotifyDeserialized(base.Deserialize(xmlReader, events)); }
+
+        public new object Deserialize(XmlReader xmlReader, string encodingStyle, XmlDeserializationEvents events) { return NotifyDeserialized(base.Deserialize(xmlReader, encodingStyle, events)); }
+
+        private object NotifyDeserialized(object o)
+        {
             IXmlDeserializationCallback callback = o as IXmlDeserializationCallback;
             if (callback != null)
                 callback.OnXmlDeserialization(this);
