@@ -48,8 +48,11 @@ namespace WPSMaker.Domain
                 {
                     using (MemoryStream ms = new MemoryStream(value))
                     {
-                        // The bitmap is built from a stream that is then disposed.
-                        Image = new Bitmap(ms);
+                        // The bitmap is copied, so it does not depend on the stream once that is disposed.
+                        using (Bitmap loaded = new Bitmap(ms))
+                        {
+                            Image = new Bitmap(loaded);
+                        }
                     }
                 }
             }
