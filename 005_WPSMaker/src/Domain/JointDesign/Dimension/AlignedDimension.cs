@@ -45,13 +45,15 @@ namespace WPSMaker.Domain.JointDesign.Dimension
         }
 
         /// <summary>
-        /// Mirror, Rotate and Translate copy only the points, so Above and Distance fall back to
-        /// false and 0 on the result.
+        /// Mirror, Rotate and Translate carry Above and Distance over to the result; Mirror
+        /// inverts Above because a reflection reverses which side is counter-clockwise.
         /// </summary>
         public IDimension Mirror(double a, double b, double c)
         {
             return new AlignedDimension
             {
+                Above = !Above,
+                Distance = Distance,
                 Point1 = Point1.Mirror(a, b, c),
                 Point2 = Point2.Mirror(a, b, c)
             };
@@ -61,6 +63,8 @@ namespace WPSMaker.Domain.JointDesign.Dimension
         {
             return new AlignedDimension
             {
+                Above = Above,
+                Distance = Distance,
                 Point1 = Point1.Rotate(angle),
                 Point2 = Point2.Rotate(angle)
             };
@@ -70,6 +74,8 @@ namespace WPSMaker.Domain.JointDesign.Dimension
         {
             return new AlignedDimension
             {
+                Above = Above,
+                Distance = Distance,
                 Point1 = Point1.Translate(delta),
                 Point2 = Point2.Translate(delta)
             };
