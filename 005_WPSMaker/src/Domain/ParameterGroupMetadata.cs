@@ -76,15 +76,23 @@ namespace WPSMaker.Domain
         [System.Xml.Serialization.XmlAttribute]
         public long ID
         {
-            get;
-            set;
+            get { return _id; }
+            set
+            {
+                _id = value;
+                if (uniqueId <= value)
+                {
+                    uniqueId = value + 1;
+                }
+            }
         }
+        private long _id;
 
         public ParameterGroupMetadata()
         {
             // Deserialization also runs this constructor, so the counter still advances for loaded
             // objects even though the stored ID then overwrites the new one. Example: after three
-            // constructions the next ID is 3 whatever IDs were read from file.
+            // constructions the next ID is 3, or one past the highest ID read from file if larger.
             ID = uniqueId++;
             ParameterMetadatas = new List<ParameterMetadata>();
             // Set to 1 to match the DefaultValue attribute, so a value of 1 is left out of the XML
