@@ -164,9 +164,17 @@ namespace WPSMaker.Domain
         [System.Xml.Serialization.XmlAttribute]
         public long ID
         {
-            get;
-            set;
+            get { return _id; }
+            set
+            {
+                _id = value;
+                if (value >= uniqueId)
+                {
+                    uniqueId = value + 1;
+                }
+            }
         }
+        private long _id;
 
         private bool _interval;
         /// <summary>
@@ -342,9 +350,8 @@ namespace WPSMaker.Domain
 
         public ParameterMetadata()
         {
-            // IDs come from one static counter shared by all parameter metadata, so IDs are unique
-            // only among objects created in this process; values read from XML replace them and
-            // can collide with later ones.
+            // IDs come from one static counter shared by all parameter metadata; values read from
+            // XML replace them and move the counter past them, so later IDs do not collide.
             ID = uniqueId++;
             // All four lists start empty, never null, so callers can add to them directly; the
             // ShouldSerialize methods below still guard against null because a setter can put it
