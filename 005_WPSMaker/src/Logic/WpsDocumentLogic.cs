@@ -125,8 +125,8 @@ namespace WPSMaker.Logic
 					firstgroup = false;
 				}
 
-				// With no valid group the code falls through and returns null.
-				if (found)
+				// With no valid group, or any incomplete group, the code falls through and returns null.
+				if (found && isvalid)
 				{
 					return new Tuple<double, double>(iminSum, imaxSum);
 				}
