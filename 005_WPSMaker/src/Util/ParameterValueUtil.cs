@@ -202,6 +202,12 @@ namespace WPSMaker.Util
                     throw e;
                 }
             }
+            else if (parameter.Metadata.Type == "Date")
+            {
+                DateTime date = DateTime.Parse(newValue);
+                paramValues.Clear();
+                paramValues.Add(date);
+            }
             else
             {
                 paramValues.Clear();
