@@ -35,7 +35,7 @@ namespace WPSMaker.Util {
             // (2,-3).
             var x1 = -a*point.Y + b*point.X;
             // If a and b are both zero, this divides by zero and the result is infinite or NaN.
-            var d = 1.0/(a*a + b*b)*(a*c + b*x1);
+            var d = 1.0/(a*a + b*b)*(-a*c + b*x1);
 
             double y0;
             // A zero b would make the general formula divide by zero. With b == 0, x1 is
