@@ -65,7 +65,7 @@ namespace WPSMaker.View.Controller.TableManager
 
                         // The inner grid is wrapped in a Cell so the outer table can place and
                         // border it like any other cell.
-                        Cell gridTableManagerCellTab = new Cell(gridTableManagerCell.Grid, styleSheet);
+                        Cell gridTableManagerCellTab = new Cell(gridTableManager.Grid, styleSheet);
                         gridTableManagerCellTab.CellContent = gridTableManagerCell.Grid;
                         gridTableManager[nCols, nSigns] = gridTableManagerCellTab;
                     }
