@@ -53,7 +53,7 @@ namespace WPSMaker.View.ViewModel
 
             // This is the flat list of all subgroups. Aggregate without a seed throws on an empty
             // sequence, so at least one top-level group is required here.
-            List<BaseMetalGroup> allGroups = baseMetalGroups.Select(e => e.SubGroups).Aggregate((aggregatedList, next) => { aggregatedList.AddRange(next); return aggregatedList; });
+            List<BaseMetalGroup> allGroups = baseMetalGroups.Select(e => e.SubGroups).Aggregate((aggregatedList, next) => aggregatedList.Concat(next).ToList());
             List<BaseMetalGroup> subGroupsWithBaseMetal = joinedList.Where(e => e.SubBaseMetalGroup != null).Select(e => e.SubBaseMetalGroup).ToList();
             IEnumerable<BaseMetalGroup> subGroupsWithoutBaseMetal = allGroups.Except(subGroupsWithBaseMetal);
             // These top-level groups have no metal of their own and no empty subgroup. Each gets
