@@ -136,9 +136,10 @@ namespace WPSMaker.View.ViewModel
 
 
                             }
-                            catch (Exception)
+                            catch (Exception e)
                             {
-
+                                System.Windows.MessageBox.Show(e.Message, LocalizationManager.Instance.Localize("WPSMaker"),
+                                    System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error);
                             }
 
 
