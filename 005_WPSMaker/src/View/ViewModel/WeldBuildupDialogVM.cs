@@ -104,9 +104,9 @@ namespace WPSMaker.View.ViewModel
                         {
                             try
                             {
-                                // The extension is compared case-sensitively, so ".DXF" or ".DWG"
-                                // falls through to the bitmap import.
-                                switch (System.IO.Path.GetExtension(dlg.FileName))
+                                // The extension is compared case-insensitively, so ".DXF" or ".DWG"
+                                // also goes to the CAD import.
+                                switch (System.IO.Path.GetExtension(dlg.FileName).ToLowerInvariant())
                                 {
                                     case ".dxf":
                                     case ".dwg":
