@@ -47,6 +47,12 @@ namespace WPSMaker.View.ViewModel
             // adding the new wrapper before removing the old one.
             weldingProcess.ParameterGroups.CollectionChanged += new NotifyCollectionChangedEventHandler((s, e) =>
             {
+                if (e.Action == NotifyCollectionChangedAction.Reset)
+                {
+                    ParameterGroupVMs.Clear();
+                    weldingProcess.ParameterGroups.ToList().ForEach(g => ParameterGroupVMs.Add(new ParameterGroupVM(g, wpsDocumentVM, layerVM)));
+                    return;
+                }
                 if (e.NewItems != null)
                 {
                     foreach (ParameterGroup pg in e.NewItems)
