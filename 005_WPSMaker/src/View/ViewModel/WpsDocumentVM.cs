@@ -44,8 +44,8 @@ namespace WPSMaker.View.ViewModel
         #region Constructor
 
         /// <summary>
-        /// The builder may be null. The electrode and layout commands check for that, but the
-        /// heat-treatment and empty-field setters call it directly.
+        /// The builder may be null. The electrode and layout commands and the heat-treatment and
+        /// empty-field setters check for that.
         /// </summary>
         public WpsDocumentVM(WpsDocument wpsDocument, WpsDocumentBuilder wpsDocumentBuilder)
         {
@@ -444,7 +444,10 @@ namespace WPSMaker.View.ViewModel
                     try
                     {
                         HideOrDisplayHeatTreatment(value);
-                        wpsDocumentBuilder.BuildDocument();
+                        if (wpsDocumentBuilder != null)
+                        {
+                            wpsDocumentBuilder.BuildDocument();
+                        }
                     }
                     catch (Exception)
                     {
@@ -473,7 +476,10 @@ namespace WPSMaker.View.ViewModel
                     try
                     {
                         HideOrDisplayEmptyParameters(value);
-                        wpsDocumentBuilder.BuildDocument();
+                        if (wpsDocumentBuilder != null)
+                        {
+                            wpsDocumentBuilder.BuildDocument();
+                        }
                     }
                     catch (Exception)
                     {
