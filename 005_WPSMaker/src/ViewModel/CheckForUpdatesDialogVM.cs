@@ -145,6 +145,10 @@ namespace WPSMaker.ViewModel
             if (latestVersionStr.Length > 0)
             {
                 latestVersion = new System.Version(latestVersionStr);
+                if (latestVersion.Revision >= 0)
+                {
+                    latestVersion = new System.Version(latestVersion.Major, latestVersion.Minor, latestVersion.Build);
+                }
             }
             else
             {
