@@ -165,6 +165,12 @@ namespace WPSMaker.ViewModel
                                 string tempFile = null;
                                 try
                                 {
+                                    // Schweißlageaufteilung löschen?
+                                    if (!AskDeleteWeldBuildup())
+                                    {
+                                        return;
+                                    }
+
                                     DxfModel dxfModel = JointDrawingVM.DrawingJDDxf;
                                     bool addedDimensionStylesRequired = false;
                                     // When no CAD drawing exists, the editor starts from an empty
@@ -194,8 +200,8 @@ namespace WPSMaker.ViewModel
                                         dlgCadEditor.ShowDialog();
                                     }
                                     // Whatever the editor left in the temp file is re-imported
-                                    // unconditionally after it closes, which replaces both
-                                    // drawings through Clear.
+                                    // after it closes, once the weld buildup deletion was
+                                    // confirmed, which replaces both drawings through Clear.
                                     importDxf(tempFile);
                                 }
                                 catch (Exception ex)
