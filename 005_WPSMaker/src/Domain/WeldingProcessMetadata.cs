@@ -34,9 +34,17 @@ namespace WPSMaker.Domain
         [System.Xml.Serialization.XmlAttribute]
         public long ID
         {
-            get;
-            set;
+            get { return _id; }
+            set
+            {
+                _id = value;
+                if (value >= uniqueId)
+                {
+                    uniqueId = value + 1;
+                }
+            }
         }
+        private long _id;
 
         private string _name;
         [System.Xml.Serialization.XmlAttribute]
@@ -133,7 +141,7 @@ namespace WPSMaker.Domain
         public WeldingProcessMetadata()
         {
             // Draws from its own static counter starting at zero; a loaded ID overwrites the new
-            // one, but the counter has still moved on.
+            // one and moves the counter past it, so later IDs do not collide.
             ID = uniqueId++;
             ParameterMetadatas = new List<ParameterMetadata>();
             ParameterGroupMetadataReferences = new List<ParameterGroupMetadataReference>();
