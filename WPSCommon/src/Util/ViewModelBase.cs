@@ -1,25 +1,50 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
 using System.Runtime.CompilerServices;
 
 namespace WPSCommon.Util
 {
-    public abstract class ViewModelBase<V> : ViewModelBase
-        where V : class
+    /// <summary>
+    /// Base of the view models: property change notification and commands made on first use.
+    /// </summary>
+    public abstract class ViewModelBase : INotifyPropertyChanged
     {
-        private V model;
+        public event PropertyChangedEventHandler PropertyChanged;
 
-        public ViewModelBase ( V model )
+        public void RaisePropertyChanged(string propertyName)
         {
-            this.model = model;
+            PropertyChangedEventHandler handler = PropertyChanged;
+            if (handler != null)
+            {
+                handler(this, new PropertyChangedEventArgs(propertyName));
+            }
         }
 
-        /**
-         * Checks wether another model is the same as the this one
-         * 
-         */
-
-        public bool EqualsModel ( V otherModel )
+        /// <summary>
+        /// Sets the field and raises PropertyChanged when the value changes.
+        /// </summary>
+        protected bool SetProperty<T>(ref T field, T value, [CallerMemberName] string propertyName = null)
         {
-            return ( this.model == otherModel );
+            if (EqualityComparer<T>.Default.Equals(field, value))
+            {
+                return false;
+            }
+            field = value;
+            RaisePropertyChanged(propertyName);
+            return true;
+        }
+
+        /// <summary>
+        /// Returns the command held in the field, making it on the first call.
+        /// </summary>
+        protected RelayCommand<T> GetRelayCommand<T>(ref RelayCommand<T> field, Action<T> execute, Predicate<T> canExecute = null)
+        {
+            if (field == null)
+            {
+                field = new RelayCommand<T>(execute, canExecute);
+            }
+            return field;
         }
     }
 }
