@@ -400,8 +400,8 @@ namespace WPSMaker.ViewModel
                 SearchTextGenerator = (GasGroupJoinElement p) => { return string.Format("{0} {1} {2}", p.Gas.Manufacturer, p.Gas.Reference, p.GasGroup.Symbol); }
             }
             };
-            var settings = TreeGenerator.GenerateTree(JoinGasGroupGas(gases, gasGroups), orderProps, true);
-            this.GasesHierarchy = new TreeNodeVM<Gas>(ConvertToGasTree(settings));
+            var generatedTreeRoot = TreeGenerator.GenerateTree(JoinGasGroupGas(gases, gasGroups), orderProps, true);
+            this.GasesHierarchy = new TreeNodeVM<Gas>(ConvertToGasTree(generatedTreeRoot));
             GasesHierarchy.PropertyChanged += GasesHierarchy_PropertyChanged;
         }
 
