@@ -79,8 +79,7 @@ namespace WPSMaker.ViewModel
 
         private void importDxf(string filename)
         {
-            var importedDxf = CadReader.Read(filename);
-            JointDrawingVM.DrawingWBDxf = importedDxf;
+            JointDrawingVM.DrawingWBDxf = CadReader.Read(filename);
             // Marks the drawing as coming from an external file; clearing resets this flag.
             JointDrawingVM.IsExternalWBDxf = true;
             JointDrawingVM.DrawingWBBmp = null;
