@@ -136,8 +136,8 @@ namespace WPSMaker.ViewModel
                 if(System.IO.File.Exists(filename))
                 {
                     System.Windows.Controls.Image img = new System.Windows.Controls.Image();
-                    img.Width = 100;
-                    img.Height = 100;
+                    img.Width = WPSCommon.Util.ResourceValues.Dialogs.WeldingPositions.IMAGE_SIZE;
+                    img.Height = WPSCommon.Util.ResourceValues.Dialogs.WeldingPositions.IMAGE_SIZE;
                     System.Windows.Media.Imaging.BitmapImage bmpImg = 
                         new System.Windows.Media.Imaging.BitmapImage();
                     bmpImg.BeginInit();
