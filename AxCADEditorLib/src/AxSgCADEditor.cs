@@ -56,8 +56,7 @@ namespace AxCADEditorLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("ProcessXML", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            string ret = this.ocx.ProcessXML(aInput);
-            return ret;
+            return this.ocx.ProcessXML(aInput);
         }
 
         public virtual CADEditorLib.IsgStringConverter Converter()
@@ -66,8 +65,7 @@ namespace AxCADEditorLib
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("Converter", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            CADEditorLib.IsgStringConverter ret = this.ocx.Converter();
-            return ret;
+            return this.ocx.Converter();
         }
 
         AxSgCADEditorEventMulticaster eventMulticaster;

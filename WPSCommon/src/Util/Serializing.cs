@@ -36,8 +36,7 @@ namespace WPSCommon.Util
             using (FileStream fs = new FileStream(filename, FileMode.Open, FileAccess.Read))
             {
                 XmlSerializer serializer = new XmlSerializer(typeof(T));
-                T myClasses = (T)serializer.Deserialize(fs);
-                return myClasses;
+                return (T)serializer.Deserialize(fs);
             }
         }
 
@@ -67,8 +66,7 @@ namespace WPSCommon.Util
             using (FileStream fs = new FileStream(filepath, FileMode.Open, FileAccess.Read))
             {
                 var binaryFormatter = new BinaryFormatter();
-                T myClasses = (T)binaryFormatter.Deserialize(fs);
-                return myClasses;
+                return (T)binaryFormatter.Deserialize(fs);
             }
         }
     }
