@@ -19,7 +19,7 @@ namespace CADEditorLib {
                     237, 121, 30, 94, 31, 79, 68, 
                     144, 240, 106, 208, 118, 173, 62, 119});
             this.m_ConnectionPointContainer.FindConnectionPoint(ref aGUID, out pCP);
-            this.m_ConnectionPoint = ((IConnectionPoint)(pCP));
+            this.m_ConnectionPoint = pCP;
             this.m_aEventSinkHelpers = new ArrayList();
         }
         

@@ -126,7 +126,7 @@ namespace WPSCommon.Util
         {
             if (invariant != null && this.dictionary.ContainsKey(invariant))
             {
-                return this.dictionary[invariant] as string;
+                return this.dictionary[invariant];
             }
             else
             {

@@ -104,7 +104,7 @@ namespace WPSCommon.DataEditor.ViewModel
                 return GetRelayCommand<string>(ref _loadCmd, (param) =>
                 {
                     // A null path makes LoadFile fail and go through its error path.
-                    Path = param as string;
+                    Path = param;
                     LoadFile();
                 }, null);
             }
