@@ -18,33 +18,33 @@ namespace AxCADEditorLib
         {
             add
             {
-                ISgCADEditorEvents_OnProcessEventHandler ev;
+                ISgCADEditorEvents_OnProcessEventHandler expected;
                 // Lock-free subscribe: re-read the field and retry until CompareExchange confirms
                 // no other thread swapped the delegate between the read and the write, so no
                 // concurrent subscription is lost.
-                ISgCADEditorEvents_OnProcessEventHandler val = onProcessHandler;
+                ISgCADEditorEvents_OnProcessEventHandler current = onProcessHandler;
                 do
                 {
-                    ev = val;
-                    ISgCADEditorEvents_OnProcessEventHandler value2 =
-                        System.Delegate.Combine(ev, value) as ISgCADEditorEvents_OnProcessEventHandler;
-                    val = System.Threading.Interlocked.CompareExchange(ref onProcessHandler, value2, ev);
-                } while (!object.ReferenceEquals(val, ev));
+                    expected = current;
+                    ISgCADEditorEvents_OnProcessEventHandler combined =
+                        System.Delegate.Combine(expected, value) as ISgCADEditorEvents_OnProcessEventHandler;
+                    current = System.Threading.Interlocked.CompareExchange(ref onProcessHandler, combined, expected);
+                } while (!object.ReferenceEquals(current, expected));
             }
 
             remove
             {
-                ISgCADEditorEvents_OnProcessEventHandler ev;
+                ISgCADEditorEvents_OnProcessEventHandler expected;
                 // Same retry loop as add; removing a handler that was never added leaves the list
                 // unchanged, and removing the last one sets the field to null.
-                ISgCADEditorEvents_OnProcessEventHandler val = onProcessHandler;
+                ISgCADEditorEvents_OnProcessEventHandler current = onProcessHandler;
                 do
                 {
-                    ev = val;
-                    ISgCADEditorEvents_OnProcessEventHandler value2 =
-                        System.Delegate.Remove(ev, value) as ISgCADEditorEvents_OnProcessEventHandler;
-                    val = System.Threading.Interlocked.CompareExchange(ref onProcessHandler, value2, ev);
-                } while (!object.ReferenceEquals(val, ev));
+                    expected = current;
+                    ISgCADEditorEvents_OnProcessEventHandler remaining =
+                        System.Delegate.Remove(expected, value) as ISgCADEditorEvents_OnProcessEventHandler;
+                    current = System.Threading.Interlocked.CompareExchange(ref onProcessHandler, remaining, expected);
+                } while (!object.ReferenceEquals(current, expected));
             }
         }
 
