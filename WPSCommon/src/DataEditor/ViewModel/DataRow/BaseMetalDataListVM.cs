@@ -39,10 +39,10 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
 
             foreach (BaseMetalDataVM vm in List)
             {
-                List<string> lines = new List<string>();
-                lines.Add(vm.Group);
-                lines.Add(vm.TypeOfBaseMetal);
-                dataRows.Add(lines);
+                List<string> cells = new List<string>();
+                cells.Add(vm.Group);
+                cells.Add(vm.TypeOfBaseMetal);
+                dataRows.Add(cells);
             }
             return dataRows;
         }

@@ -47,13 +47,13 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
             var returnList = new List<List<string>>();
             foreach (BaseMetalVM m in this.List)
             {
-                var t = new List<string>();
-				t.Add(m.BaseMetalGroupHeader);
-				t.Add(m.BaseMetalReferenceHeader);
-				t.Add(m.BaseMetalNameHeader);
-				t.Add(m.BaseMetalNumberHeader);
-				t.Add(m.BaseMetalMaterialHeader);
-                returnList.Add(t);
+                var cells = new List<string>();
+				cells.Add(m.BaseMetalGroupHeader);
+				cells.Add(m.BaseMetalReferenceHeader);
+				cells.Add(m.BaseMetalNameHeader);
+				cells.Add(m.BaseMetalNumberHeader);
+				cells.Add(m.BaseMetalMaterialHeader);
+                returnList.Add(cells);
             }
             return returnList;
         }

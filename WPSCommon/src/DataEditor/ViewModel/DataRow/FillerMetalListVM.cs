@@ -47,14 +47,14 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
             var returnList = new List<List<string>>();
             foreach (FillerMetalVM m in this.List)
             {
-                var t = new List<string>();
-				t.Add(m.FillerMetalManufacturerHeader);
-				t.Add(m.FillerMetalTradeNameHeader);
-				t.Add(m.FillerMetalReferenceHeader);
-				t.Add(m.FillerMetalNameHeader);
-				t.Add(m.FillerMetalNumberHeader);
-				t.Add(m.FillerMetalMaterialHeader);
-                returnList.Add(t);
+                var cells = new List<string>();
+				cells.Add(m.FillerMetalManufacturerHeader);
+				cells.Add(m.FillerMetalTradeNameHeader);
+				cells.Add(m.FillerMetalReferenceHeader);
+				cells.Add(m.FillerMetalNameHeader);
+				cells.Add(m.FillerMetalNumberHeader);
+				cells.Add(m.FillerMetalMaterialHeader);
+                returnList.Add(cells);
             }
             return returnList;
         }

@@ -54,18 +54,18 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
             var returnList = new List<List<string>>();
             foreach (GasDataVM m in this.List)
             {
-                var t = new List<string>();
-                t.Add(m.Reference);
-                t.Add(m.Symbol);
-                t.Add(m.CO2);
-                t.Add(m.O2);
-                t.Add(m.Ar);
-                t.Add(m.He);
-                t.Add(m.H2);
-                t.Add(m.N2);
-                t.Add(m.NO);
-                t.Add(m.Prozesse);
-                returnList.Add(t);
+                var cells = new List<string>();
+                cells.Add(m.Reference);
+                cells.Add(m.Symbol);
+                cells.Add(m.CO2);
+                cells.Add(m.O2);
+                cells.Add(m.Ar);
+                cells.Add(m.He);
+                cells.Add(m.H2);
+                cells.Add(m.N2);
+                cells.Add(m.NO);
+                cells.Add(m.Prozesse);
+                returnList.Add(cells);
             }
             return returnList;
         }

@@ -46,20 +46,20 @@ namespace WPSCommon.DataEditor.ViewModel.DataRow
             var returnList = new List<List<string>>();
             foreach (GasVM m in this.List)
             {
-                var t = new List<string>();
-                t.Add(m.GasTradeNameHeader);
-                t.Add(m.GasManufacturerHeader);
-                t.Add(m.GasSymbolHeader);
-                t.Add(m.GasReferenceHeader);
-                t.Add(m.GasDesignationHeader);
-                t.Add(m.GasCO2Header);
-                t.Add(m.GasO2Header);
-                t.Add(m.GasArHeader);
-                t.Add(m.GasHeHeader);
-                t.Add(m.GasH2Header);
-                t.Add(m.GasN2Header);
-                t.Add(m.GasNOHeader);
-                returnList.Add(t);
+                var cells = new List<string>();
+                cells.Add(m.GasTradeNameHeader);
+                cells.Add(m.GasManufacturerHeader);
+                cells.Add(m.GasSymbolHeader);
+                cells.Add(m.GasReferenceHeader);
+                cells.Add(m.GasDesignationHeader);
+                cells.Add(m.GasCO2Header);
+                cells.Add(m.GasO2Header);
+                cells.Add(m.GasArHeader);
+                cells.Add(m.GasHeHeader);
+                cells.Add(m.GasH2Header);
+                cells.Add(m.GasN2Header);
+                cells.Add(m.GasNOHeader);
+                returnList.Add(cells);
             }
             return returnList;
         }
