@@ -159,12 +159,12 @@ namespace WPSCommon.Util
         {
             var avaibleLanguages = new List<string>();
             var filePaths = Directory.GetFiles(ResourceValues.Localization.DICT_PATH, "*.lang");
-            string localizedValue;
+            string language;
 
             foreach (var path in filePaths)
             {
-                localizedValue = Path.GetFileNameWithoutExtension(path);
-                avaibleLanguages.Add(localizedValue);
+                language = Path.GetFileNameWithoutExtension(path);
+                avaibleLanguages.Add(language);
             }
 
             return avaibleLanguages;
