@@ -126,7 +126,7 @@ namespace WPSCommon.Util
         {
             if (invariant != null && this.dictionary.ContainsKey(invariant))
             {
-                return this.dictionary[invariant] as string;
+                return this.dictionary[invariant];
             }
             else
             {
@@ -159,12 +159,12 @@ namespace WPSCommon.Util
         {
             var avaibleLanguages = new List<string>();
             var filePaths = Directory.GetFiles(ResourceValues.Localization.DICT_PATH, "*.lang");
-            string localizedValue;
+            string language;
 
             foreach (var path in filePaths)
             {
-                localizedValue = Path.GetFileNameWithoutExtension(path);
-                avaibleLanguages.Add(localizedValue);
+                language = Path.GetFileNameWithoutExtension(path);
+                avaibleLanguages.Add(language);
             }
 
             return avaibleLanguages;
