@@ -336,7 +336,7 @@ Public Class Rohr
     ''' 1.5708.
     ''' </summary>
     Function deg2rad(ByVal winkel)
-        winkel = (winkel * 3.141592653589793) / 180
+        winkel = (winkel * Math.PI) / 180
         Return winkel
     End Function
 End Class
