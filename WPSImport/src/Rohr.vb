@@ -198,15 +198,15 @@ Public Class Rohr
             abpoint9 = New Point(x0 - hypo - Spaltmass * mf / 2 - rad1o * mf * Math.Cos(deg2rad(a1)), y0 - Dickemass1 / 2 * mf + nm1 * mf - anka - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1)))
             abpoint10 = New Point(x0 + hypo - Spaltmass * mf / 2 - rad1u * mf * Math.Cos(deg2rad(b1)), y0 + Dickemass1 / 2 * mf - Dickemass1 * mf + nm1 * mf + anka + rad1u * mf - rad1u * mf * Math.Sin(deg2rad(b1)))
 
-            Dim mypath As New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent30, Color.Black, Color.White)
+            Dim fillbrush As New System.Drawing.Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent30, Color.Black, Color.White)
 
             Dim abpoint7 As New Point(x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka)
             Dim abpoint8 As New Point(x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka)
             ' Filling before the outlines keeps the 2-unit edges on top of the hatch.
             Dim mypoints() As Point = {abpoint1, abpoint2, abpoint5, abpoint7}
-            g.FillPolygon(mypath, mypoints)
+            g.FillPolygon(fillbrush, mypoints)
             mypoints = {abpoint3, abpoint4, abpoint6, abpoint8}
-            g.FillPolygon(mypath, mypoints)
+            g.FillPolygon(fillbrush, mypoints)
 
             g.DrawLine(drwpn, abpoint1, abpoint2)
             g.DrawLine(drwpn, abpoint3, abpoint4)
