@@ -96,13 +96,13 @@ Public Class Ecknaht
 
         ' The arrowhead is a 6 px wide, 8 px long stroked triangle. Dimension lines get it on both
         ' ends, leader lines only at their start.
-        Dim c As New System.Drawing.Drawing2D.CustomLineCap(Nothing, pfad)
-        c.BaseInset = 0
-        c.WidthScale = 1
-        c.StrokeJoin = Drawing2D.LineJoin.Miter
-        Masspen.CustomEndCap = c
-        Masspen.CustomStartCap = c
-        Hilfspen.CustomStartCap = c
+        Dim arrowcap As New System.Drawing.Drawing2D.CustomLineCap(Nothing, pfad)
+        arrowcap.BaseInset = 0
+        arrowcap.WidthScale = 1
+        arrowcap.StrokeJoin = Drawing2D.LineJoin.Miter
+        Masspen.CustomEndCap = arrowcap
+        Masspen.CustomStartCap = arrowcap
+        Hilfspen.CustomStartCap = arrowcap
 
         ' Rotation is appended after scaling, so the pivot must be in scaled device coordinates,
         ' hence the multiplication by the factor at index 30.
