@@ -61,7 +61,7 @@ namespace WPSMaker.Domain
             // MetadataManager must be initialised before any document is created, including by the
             // XmlSerializer.
             MetadataVersion = MetadataManager.Instance.Data.Version;
-            // #62279 Save the language of the document
+            // Save the language of the document
             this.Language = Thread.CurrentThread.CurrentCulture.Name;
 
             // Every section is created in the default constructor because the XmlSerializer calls
