@@ -92,8 +92,7 @@ namespace WPSMaker.Util
                 // ConvertBase64StringToBitmap.
                 bmp.Save(ms, ImageFormat.Png);
                 byte[] arr = ms.ToArray();
-                string String = Convert.ToBase64String(arr);
-                return String;
+                return Convert.ToBase64String(arr);
             }
         }
 
@@ -108,8 +107,7 @@ namespace WPSMaker.Util
 
             // The stream is left open because a GDI+ Bitmap needs its source stream for its whole
             // lifetime.
-            Bitmap img = new Bitmap(ms);
-            return img;
+            return new Bitmap(ms);
         }
     }
 }

@@ -231,8 +231,7 @@ namespace WPSMaker.Util
         {
             var group = GetParameterGroupVMByName(parameterGroupName, parameterGroupVMs);
             // Matches on NativeName within the group, via FindParameterVMForName.
-            var parameterVm = GetParameterVMForName(parameterName, group.ParameterVMs);
-            return parameterVm;
+            return GetParameterVMForName(parameterName, group.ParameterVMs);
         }
 
         public static ParameterVM GetParameterVMForName(string name, IEnumerable<ParameterVM> parameterVMs)
@@ -253,8 +252,7 @@ namespace WPSMaker.Util
         public static ParameterVM GetStyleSettingParameterVMForName(string groupName, string parameterName, StyleSettingsVM styleSettingsVM)
         {
             var group = GetParameterGroupVMByName(groupName, styleSettingsVM.ParameterGroupVMs);
-            var vm = GetParameterVMForName(parameterName, group.ParameterVMs);
-            return vm;
+            return GetParameterVMForName(parameterName, group.ParameterVMs);
         }
     }
 }
