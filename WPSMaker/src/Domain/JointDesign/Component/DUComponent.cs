@@ -205,7 +205,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
 
             // The left plate edge is taken from the outermost of the two groove ends, so both
             // horizontal lines share one x.
-            var x = (float)Math.Min(topEnd.X, bottomEnd.X) - HorizontalLineLength;
+            var x = Math.Min(topEnd.X, bottomEnd.X) - HorizontalLineLength;
             var topHorizontalLine = new Line(topEnd, new System.Drawing.PointF(x, top));
             var bottomHorizontalLine = new Line(bottomEnd, new System.Drawing.PointF(x, bottom));
             polyline.Vertices.Add(new Vertex(topHorizontalLine.End, 0));

@@ -116,7 +116,7 @@ namespace WPSMaker.Domain.JointDesign.Component
 
             // Both plate surface lines end at the same x, HorizontalLineLength beyond whichever
             // bevel reaches further left.
-            float x = (float) global::System.Math.Min(line3.End.X, line4.End.X) - HorizontalLineLength;
+            float x = global::System.Math.Min(line3.End.X, line4.End.X) - HorizontalLineLength;
 
             var line6 = new Line(line3.End, new global::System.Drawing.PointF(x, line3.End.Y));
             var line7 = new Line(line4.End, new global::System.Drawing.PointF(x, line4.End.Y));

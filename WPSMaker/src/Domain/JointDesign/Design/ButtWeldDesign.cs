@@ -122,7 +122,7 @@ namespace WPSMaker.Domain.JointDesign.Design
             Dimensions.Clear();
 
             // A gap within 0.0001 of zero is treated as no gap and gets no dimension.
-            if (!((double) Gap).EqualsEpsilon(0.0001))
+            if (!Gap.EqualsEpsilon(0.0001))
             {
                 // delta is the depth of the lower plate's bottom below y=0. It pushes the gap
                 // dimension below the plates, plus 2 for clearance. Missing plates give a delta of
@@ -146,7 +146,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                 Dimensions.Add(d);
             }
 
-            if (!((double) DeltaY).EqualsEpsilon(0.0001))
+            if (!DeltaY.EqualsEpsilon(0.0001))
             {
                 var d = new AlignedDimension();
                 // The vertical offset is also centered on the origin, between the two plates'

@@ -50,7 +50,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         {
             Dimensions.Clear();
             // A gap below 0.0001 gets no dimension.
-            if (!((double) Gap).EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, 0.0001))
             {
                 var gapDimension = new AlignedDimension
                 {
