@@ -95,7 +95,7 @@ namespace WPSMaker.Domain.JointDesign.Component
             
             // The bevel angle dimension is left out when the bevel is square, because a zero-width
             // angle cannot be dimensioned.
-            if (!DoubleExtensions.EqualsEpsilon(deltaX, 0, 0.0001))
+            if (!DoubleExtensions.EqualsEpsilon(deltaX, 0, DoubleExtensions.DefaultEpsilon))
             {
                 AngularDimension bevelAngleDim = new AngularDimension(new PointF(this.DeltaX, 0), new PointF(this.DeltaX, this.Thickness),
                         new PointF(this.DeltaX - deltaX, this.Thickness));
@@ -105,7 +105,7 @@ namespace WPSMaker.Domain.JointDesign.Component
             }
             // The overhang is measured from the origin to DeltaX in either direction. Min and Max
             // keep the line ordered left to right.
-            if (!DoubleExtensions.EqualsEpsilon(DeltaX, 0, 0.0001))
+            if (!DoubleExtensions.EqualsEpsilon(DeltaX, 0, DoubleExtensions.DefaultEpsilon))
             {
                 LineLengthDimension overhangDim = new LineLengthDimension(new Line(new PointF(Math.Min(DeltaX, 0), 0),
                      new PointF(Math.Max(DeltaX, 0), 0)));

@@ -140,7 +140,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         {
             Dimensions.Clear();
             // A gap smaller than 0.0001 counts as no gap and gets no dimension.
-            if (!Gap.EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var gapDimension = new AlignedDimension
                 {
@@ -151,7 +151,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                 };
                 Dimensions.Add(gapDimension);
             }
-            if (!Angle.EqualsEpsilon(0, 0.0001))
+            if (!Angle.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var radius = 15.0;
                 if (Component1 != null)

@@ -84,7 +84,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         protected override void AddAdditionalDimensions()
         {
             Dimensions.Clear();
-            if (!Gap.EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var gapDimension = new AlignedDimension
                 {

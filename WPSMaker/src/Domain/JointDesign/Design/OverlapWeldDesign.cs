@@ -50,7 +50,7 @@ namespace WPSMaker.Domain.JointDesign.Design
         {
             Dimensions.Clear();
             // A gap below 0.0001 gets no dimension.
-            if (!Gap.EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var gapDimension = new AlignedDimension
                 {
