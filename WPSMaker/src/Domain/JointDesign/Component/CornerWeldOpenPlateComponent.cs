@@ -100,7 +100,7 @@ namespace WPSMaker.Domain.JointDesign.Component
                 AngularDimension bevelAngleDim = new AngularDimension(new PointF(this.DeltaX, 0), new PointF(this.DeltaX, this.Thickness),
                         new PointF(this.DeltaX - deltaX, this.Thickness));
                 bevelAngleDim.Radius = this.Thickness+5;
-                bevelAngleDim.ExtensionLineGap = 2;
+                bevelAngleDim.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 this.dimensions.Add(bevelAngleDim);
             }
             // The overhang is measured from the origin to DeltaX in either direction. Min and Max

@@ -233,7 +233,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
             segments.Add(orientationLine);
             this.LabelPosition = new System.Drawing.PointF(0.7f * x, 0);
             var lineLengthDimension = new LineLengthDimension(body);
-            lineLengthDimension.Distance = 8;
+            lineLengthDimension.Distance = DimensionFormat.faceDimensionDistance;
             lineLengthDimension.Above = false;
             dimensions.Add(lineLengthDimension);
             var arcRadiusDimension = new ArcRadiusDimension(topArc);
@@ -249,7 +249,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
                     angularDimension.Radius += AdjustAngularDimension(this.Thickness);
                 }
 
-                angularDimension.ExtensionLineGap = 2;
+                angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 dimensions.Add(angularDimension);
             }
 
@@ -263,7 +263,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
                     angularDimension.Radius += AdjustAngularDimension(this.Thickness);
                 }
 
-                angularDimension.ExtensionLineGap = 2;
+                angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 dimensions.Add(angularDimension);
             }
 

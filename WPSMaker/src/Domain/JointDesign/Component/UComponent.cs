@@ -140,7 +140,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
             segments.Add(orientationLine);
             this.LabelPosition = new System.Drawing.PointF(0.7f * x, 0);
             var lineLengthDimension = new LineLengthDimension(body);
-            lineLengthDimension.Distance = 8;
+            lineLengthDimension.Distance = DimensionFormat.faceDimensionDistance;
             lineLengthDimension.Above = false;
             dimensions.Add(lineLengthDimension);
             var arcRadiusDimension = new ArcRadiusDimension(topArc);
@@ -155,7 +155,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
                     angularDimension.Radius += AdjustAngularDimension(this.Thickness);
                 }
 
-                angularDimension.ExtensionLineGap = 2;
+                angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 dimensions.Add(angularDimension);
             }
 

@@ -145,14 +145,14 @@ namespace WPSMaker.Domain.JointDesign.Component
             // Dimensions
             var dimension0 = new LineLengthDimension(line1);
             // Root face length dimension, drawn on the side given by Above = false.
-            dimension0.Distance = 8.0;
+            dimension0.Distance = DimensionFormat.faceDimensionDistance;
             dimension0.Above = false;
             dimensions.Add(dimension0);
 
             var dimension1 = new AngularDimension(line3.Beginning,
                                                   new global::System.Drawing.PointF(line3.Beginning.X, line3.End.Y),
                                                   line3.End);
-            dimension1.ExtensionLineGap = 2.0;
+            dimension1.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
 
             // Radius grows with bevel length so the arc clears the bevel. Example: length 10 gives
             // 1.1*10 + 5 = 16.
@@ -170,7 +170,7 @@ namespace WPSMaker.Domain.JointDesign.Component
             var dimension2 = new AngularDimension(line4.Beginning, line4.End,
                                                   new global::System.Drawing.PointF(line4.Beginning.X, line4.End.Y));
 
-            dimension2.ExtensionLineGap = 2.0;
+            dimension2.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
             dimension2.Radius = (1.1*line4.Length + 5.0);
             if (this.Number == 1)
             {

@@ -116,14 +116,14 @@ namespace WPSMaker.Domain.JointDesign.Component {
             this.LabelPosition = new System.Drawing.PointF(0.7f * x, 0);
 
             var lineLengthDimension = new LineLengthDimension(body);
-            lineLengthDimension.Distance = 8;
+            lineLengthDimension.Distance = DimensionFormat.faceDimensionDistance;
             lineLengthDimension.Above = false;
             this.dimensions.Add(lineLengthDimension);
             var angularDimension = new AngularDimension(
                 topSideLine.Beginning,
                 new System.Drawing.PointF(topSideLine.Beginning.X, topSideLine.End.Y),
                 topSideLine.End);
-            angularDimension.ExtensionLineGap = 2;
+            angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
             // The arc radius grows with the bevel length plus a margin of 5; a bevel of length 10
             // gives 16.
             angularDimension.Radius = 1.1 * topSideLine.Length + 5;

@@ -259,12 +259,12 @@ namespace WPSMaker.Domain.JointDesign.Design
             DxfModel model = new DxfModel();
             // Text height grows with the drawing scale and is relative to a base font size of 8;
             // for example, factor 2 and font size 8 give a height of 3.0.
-            model.DefaultDimensionStyle.TextHeight = 1.5 * fontSizeFactor * (this.DimensioningFontSize / 8);
+            model.DefaultDimensionStyle.TextHeight = DimensionFormat.textHeight * fontSizeFactor * (this.DimensioningFontSize / 8);
             model.DefaultDimensionStyle.ArrowSize = 3.0 * fontSizeFactor;
             model.DefaultDimensionStyle.Rounding = 0.01;
             model.DefaultDimensionStyle.ZeroHandling = ZeroHandling.SuppressDecimalLeadingAndTrailingZeroes;
-            model.DefaultDimensionStyle.ExtensionLineWeight = 10;
-            model.DefaultDimensionStyle.DimensionLineWeight = 10;
+            model.DefaultDimensionStyle.ExtensionLineWeight = DimensionFormat.extensionLineWeight;
+            model.DefaultDimensionStyle.DimensionLineWeight = DimensionFormat.lineWeight;
 
             DxfLayer geometryLayer = new DxfLayer("Geometry");
             geometryLayer.LineWeight = 60;

@@ -147,7 +147,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                     Point1 = new PointF(0, 0),
                     Point2 = new PointF(0, (float)Gap),
                     Above = true,
-                    Distance = 4
+                    Distance = DimensionFormat.alignedDimensionDistance
                 };
                 Dimensions.Add(gapDimension);
             }
@@ -166,7 +166,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                     (new PointF(0, 0), new PointF(1, 0), new PointF((float) Math.Cos(Angle), (float) Math.Sin(Angle)))
                 {
                     Radius = radius,
-                    ExtensionLineGap = 2
+                    ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap
                 };
                 Dimensions.Add(angularDimension);
             }

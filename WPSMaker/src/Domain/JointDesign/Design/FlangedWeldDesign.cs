@@ -91,7 +91,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                     Point1 = new PointF(-0.5f*(float) Gap, 0f),
                     Point2 = new PointF(0.5f*(float) Gap, 0f),
                     Above = true,
-                    Distance = 4
+                    Distance = DimensionFormat.alignedDimensionDistance
                 };
                 Dimensions.Add(gapDimension);
             }
