@@ -78,27 +78,26 @@ namespace WPSMaker.Domain.JointDesign.Component
 
             PolyLine outerOpenPlatePolyLine = new PolyLine();
             double angle = this.BevelAngle;
-            // This local variable hides the DeltaX property. It is the horizontal run of the
-            // bevel: for angle π/4 and thickness 10, it is 10.
-            float deltaX = (float)(Math.Tan(angle) * this.Thickness);
+            // The horizontal run of the bevel: for angle π/4 and thickness 10, it is 10.
+            float bevelShift = (float)(Math.Tan(angle) * this.Thickness);
             // The vertices go top-left, top of the bevel, bevel foot at (DeltaX, 0), then
             // bottom-left. The outline is not marked as closed.
-            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - this.Width - deltaX, this.Thickness), 0));
-            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - deltaX, this.Thickness), 0));
+            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - this.Width - bevelShift, this.Thickness), 0));
+            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - bevelShift, this.Thickness), 0));
             outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX, 0), 0));
-            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - this.Width - deltaX, 0), 0));
+            outerOpenPlatePolyLine.Vertices.Add(new Vertex(new PointF(this.DeltaX - this.Width - bevelShift, 0), 0));
             this.segments.Add(outerOpenPlatePolyLine);
 
             // ============ dimensioning ============
 
-            this.LabelPosition = new PointF(0.7f * (this.DeltaX - this.Width - deltaX), 0.5f * this.Thickness);
+            this.LabelPosition = new PointF(0.7f * (this.DeltaX - this.Width - bevelShift), 0.5f * this.Thickness);
             
             // The bevel angle dimension is left out when the bevel is square, because a zero-width
             // angle cannot be dimensioned.
-            if (!DoubleExtensions.EqualsEpsilon(deltaX, 0, DoubleExtensions.DefaultEpsilon))
+            if (!DoubleExtensions.EqualsEpsilon(bevelShift, 0, DoubleExtensions.DefaultEpsilon))
             {
                 AngularDimension bevelAngleDim = new AngularDimension(new PointF(this.DeltaX, 0), new PointF(this.DeltaX, this.Thickness),
-                        new PointF(this.DeltaX - deltaX, this.Thickness));
+                        new PointF(this.DeltaX - bevelShift, this.Thickness));
                 bevelAngleDim.Radius = this.Thickness+5;
                 bevelAngleDim.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 this.dimensions.Add(bevelAngleDim);
@@ -116,8 +115,8 @@ namespace WPSMaker.Domain.JointDesign.Component
                 this.dimensions.Add(overhangDim);
             }
             AlignedDimension thicknessDim = new AlignedDimension();
-            thicknessDim.Point1 = new PointF(0.9f * (DeltaX - Width - deltaX), Thickness);
-            thicknessDim.Point2 = new PointF(0.9f * (DeltaX - Width - deltaX), 0);
+            thicknessDim.Point1 = new PointF(0.9f * (DeltaX - Width - bevelShift), Thickness);
+            thicknessDim.Point2 = new PointF(0.9f * (DeltaX - Width - bevelShift), 0);
             this.dimensions.Add(thicknessDim);
         }
         /// <summary>
