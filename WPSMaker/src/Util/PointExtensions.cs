@@ -30,27 +30,27 @@ namespace WPSMaker.Util {
         public static PointF Mirror(this PointF point, double a, double b, double c) {
             PointF result = new PointF();
 
-            // d and y0 are the foot of the perpendicular from the point to the line. The result is
+            // x0 and y0 are the foot of the perpendicular from the point to the line. The result is
             // that foot plus the point's offset from it, e.g. foot (2,0) and point (2,3) give
             // (2,-3).
             var x1 = -a*point.Y + b*point.X;
             // If a and b are both zero, this divides by zero and the result is infinite or NaN.
-            var d = 1.0/(a*a + b*b)*(-a*c + b*x1);
+            var x0 = 1.0/(a*a + b*b)*(-a*c + b*x1);
 
             double y0;
             // A zero b would make the general formula divide by zero. With b == 0, x1 is
             // -a*point.Y, so y0 equals point.Y.
             if(b == 0) {
-                y0 = -(-b*d + x1)/a;
+                y0 = -(-b*x0 + x1)/a;
             }
             else {
-                y0 = -(a*d + c)/b;
+                y0 = -(a*x0 + c)/b;
             }
 
-            var deltaX = point.X - d;
+            var deltaX = point.X - x0;
             var deltaY = point.Y - y0;
 
-            result.X = (float)(d - deltaX);
+            result.X = (float)(x0 - deltaX);
             result.Y = (float)(y0 - deltaY);
 
             return result;
