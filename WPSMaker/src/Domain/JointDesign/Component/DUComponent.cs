@@ -205,7 +205,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
 
             // The left plate edge is taken from the outermost of the two groove ends, so both
             // horizontal lines share one x.
-            var x = (float)Math.Min(topEnd.X, bottomEnd.X) - HorizontalLineLength;
+            var x = Math.Min(topEnd.X, bottomEnd.X) - HorizontalLineLength;
             var topHorizontalLine = new Line(topEnd, new System.Drawing.PointF(x, top));
             var bottomHorizontalLine = new Line(bottomEnd, new System.Drawing.PointF(x, bottom));
             polyline.Vertices.Add(new Vertex(topHorizontalLine.End, 0));
@@ -233,7 +233,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
             segments.Add(orientationLine);
             this.LabelPosition = new System.Drawing.PointF(0.7f * x, 0);
             var lineLengthDimension = new LineLengthDimension(body);
-            lineLengthDimension.Distance = 8;
+            lineLengthDimension.Distance = DimensionFormat.faceDimensionDistance;
             lineLengthDimension.Above = false;
             dimensions.Add(lineLengthDimension);
             var arcRadiusDimension = new ArcRadiusDimension(topArc);
@@ -249,7 +249,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
                     angularDimension.Radius += AdjustAngularDimension(this.Thickness);
                 }
 
-                angularDimension.ExtensionLineGap = 2;
+                angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 dimensions.Add(angularDimension);
             }
 
@@ -263,7 +263,7 @@ namespace WPSMaker.Domain.JointDesign.Component {
                     angularDimension.Radius += AdjustAngularDimension(this.Thickness);
                 }
 
-                angularDimension.ExtensionLineGap = 2;
+                angularDimension.ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap;
                 dimensions.Add(angularDimension);
             }
 

@@ -140,18 +140,18 @@ namespace WPSMaker.Domain.JointDesign.Design
         {
             Dimensions.Clear();
             // A gap smaller than 0.0001 counts as no gap and gets no dimension.
-            if (!Gap.EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var gapDimension = new AlignedDimension
                 {
                     Point1 = new PointF(0, 0),
                     Point2 = new PointF(0, (float)Gap),
                     Above = true,
-                    Distance = 4
+                    Distance = DimensionFormat.alignedDimensionDistance
                 };
                 Dimensions.Add(gapDimension);
             }
-            if (!Angle.EqualsEpsilon(0, 0.0001))
+            if (!Angle.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var radius = 15.0;
                 if (Component1 != null)
@@ -166,7 +166,7 @@ namespace WPSMaker.Domain.JointDesign.Design
                     (new PointF(0, 0), new PointF(1, 0), new PointF((float) Math.Cos(Angle), (float) Math.Sin(Angle)))
                 {
                     Radius = radius,
-                    ExtensionLineGap = 2
+                    ExtensionLineGap = DimensionFormat.angularDimensionExtensionLineGap
                 };
                 Dimensions.Add(angularDimension);
             }

@@ -84,14 +84,14 @@ namespace WPSMaker.Domain.JointDesign.Design
         protected override void AddAdditionalDimensions()
         {
             Dimensions.Clear();
-            if (!((double) Gap).EqualsEpsilon(0, 0.0001))
+            if (!Gap.EqualsEpsilon(0, DoubleExtensions.DefaultEpsilon))
             {
                 var gapDimension = new AlignedDimension
                 {
                     Point1 = new PointF(-0.5f*(float) Gap, 0f),
                     Point2 = new PointF(0.5f*(float) Gap, 0f),
                     Above = true,
-                    Distance = 4
+                    Distance = DimensionFormat.alignedDimensionDistance
                 };
                 Dimensions.Add(gapDimension);
             }
