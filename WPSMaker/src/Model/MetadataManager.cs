@@ -34,9 +34,7 @@ namespace WPSMaker.Model
         /// </summary>
         public void Load(string filename)
         {
-            var temp = WPSCommon.Util.Serializing.Serializing.XmlDesearialize<Metadata>(filename);
-
-            this.Data = temp;
+            this.Data = WPSCommon.Util.Serializing.Serializing.XmlDesearialize<Metadata>(filename);
             this.Data.ConnectReferences();
         }
 
