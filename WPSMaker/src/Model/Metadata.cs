@@ -62,7 +62,7 @@ namespace WPSMaker.Model {
         }
         public void ResetToFactoryDefaults() {
             // resetin all the parameters no group
-            var noGroupParametersVMs = HeadDataMetadata.ParameterMetadatas
+            var noGroupParameterMetadatas = HeadDataMetadata.ParameterMetadatas
                 .Union(WeldDataMetadata.ParameterMetadatas)
                 .Union(FootDataMetadata.ParameterMetadatas)
                 .Union(HeatTreatmentMetadata.ParameterMetadatas)
@@ -70,14 +70,14 @@ namespace WPSMaker.Model {
                 .Union(PassMetadata.ParameterMetadatas)
                 .Union(ThermalEfficiencyMetadata.ParameterMetadatas).ToList();
 
-            noGroupParametersVMs.ForEach(e => { ResetParameterMetadataToFactoryDefaults(e); });
+            noGroupParameterMetadatas.ForEach(e => { ResetParameterMetadataToFactoryDefaults(e); });
 
             // Reseting in the style settings
-            foreach (var pgGV in StyleDataMetadata.ParameterGroupMetadatas)
+            foreach (var styleGroup in StyleDataMetadata.ParameterGroupMetadatas)
             {
-                foreach (var pmVM in pgGV.ParameterMetadatas)
+                foreach (var styleParameter in styleGroup.ParameterMetadatas)
                 {
-                    ResetParameterMetadataToFactoryDefaults(pmVM);
+                    ResetParameterMetadataToFactoryDefaults(styleParameter);
                 }
             }
             // resetting in the parameter groups
