@@ -43,20 +43,20 @@ namespace WPSMaker.Model
                 string SourcePath = WPSCommon.Util.UserDataFolder.GetApplicationPath() + "Resources\\Samples";
 
                 // Get destination folder    
-                string AppDataWPSMaker2Path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "WPS Maker 2");
+                string DocumentsWPSMaker2Path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "WPS Maker 2");
 
                 // Check + copy samples to the data folder
                 if (Directory.Exists(SourcePath))
                 {
                     //Copy source subfolder structure to destination
-                    if (Directory.Exists(AppDataWPSMaker2Path) == false)
-                    { Directory.CreateDirectory(AppDataWPSMaker2Path); }
+                    if (Directory.Exists(DocumentsWPSMaker2Path) == false)
+                    { Directory.CreateDirectory(DocumentsWPSMaker2Path); }
                         // Every folder is created before any file is copied, so each File.Copy
                         // below has an existing target folder. Target paths replace the source
                         // prefix with the documents folder path.
-                        foreach (var infile in Directory.GetDirectories(SourcePath, "*", SearchOption.AllDirectories))
+                        foreach (var indir in Directory.GetDirectories(SourcePath, "*", SearchOption.AllDirectories))
                         {
-                            Directory.CreateDirectory((infile.Replace(SourcePath, AppDataWPSMaker2Path)));
+                            Directory.CreateDirectory((indir.Replace(SourcePath, DocumentsWPSMaker2Path)));
                     }
 
                     //Copy source files to destination folders
@@ -64,7 +64,7 @@ namespace WPSMaker.Model
                     {
                         // Overwrite is true, so each run replaces any same-named sample in the
                         // user's folder, including one the user edited.
-                        File.Copy(infile, (infile.Replace(SourcePath, AppDataWPSMaker2Path)), true);
+                        File.Copy(infile, (infile.Replace(SourcePath, DocumentsWPSMaker2Path)), true);
                     }
                 }
             }
