@@ -154,15 +154,15 @@ namespace WPSMaker.Logic.Import.Util {
                 // Positions come from the document-wide "Stammdaten" element, not from the layer,
                 // so every layer gets the same list. Splitting on ',' keeps any spaces around the
                 // items.
-                string[] wps = wpsDocumentXml.Element("Stammdaten").Element("Schweissposition").Value.Split(',');
+                string[] positions = wpsDocumentXml.Element("Stammdaten").Element("Schweissposition").Value.Split(',');
                 Parameter weldingPositions = ModelTreeHelper.GetParameterForName("WeldingPositions", layer.Parameters);
                 // Values are cleared before adding, so the legacy list replaces the defaults
                 // instead of adding to them; a failure during the split leaves the defaults
                 // untouched.
                 weldingPositions.Values.Clear();
-                foreach (string wp in wps)
+                foreach (string position in positions)
                 {
-                    weldingPositions.Values.Add(wp);
+                    weldingPositions.Values.Add(position);
                 }
             }
             catch (Exception ex)
@@ -192,12 +192,12 @@ namespace WPSMaker.Logic.Import.Util {
         /// throws from First().
         /// </summary>
         private Dictionary<string, string> GetLegacyParametersOfLayer() {
-            IEnumerable<XElement> layers = wpsDocumentXml.Element("Parameterliste").Elements("Lage" + layerNr);
+            IEnumerable<XElement> layerElements = wpsDocumentXml.Element("Parameterliste").Elements("Lage" + layerNr);
             Dictionary<string, string> layerParseToDictionary = new Dictionary<string, string>();
 
-            foreach (XElement layer in layers)
+            foreach (XElement layerElement in layerElements)
             {
-                layerParseToDictionary.Add(layer.Elements().First().Name.LocalName, layer.Elements().First().Value);
+                layerParseToDictionary.Add(layerElement.Elements().First().Name.LocalName, layerElement.Elements().First().Value);
             }
 
             return layerParseToDictionary;
