@@ -21,13 +21,13 @@ namespace WPSMaker.View.Dialogs.JointDesign
         {
             // Throws unless DataContext is an IComponentVM.
             var dataContext = (IComponentVM) DataContext;
-            dataContext.Width /= 1.2f;
+            dataContext.Width /= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
 
         private void ScaleFactorPlus_ButtonClick(object sender, RoutedEventArgs e)
         {
             var dataContext = (IComponentVM)DataContext;
-            dataContext.Width *= 1.2f;
+            dataContext.Width *= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
     }
 }

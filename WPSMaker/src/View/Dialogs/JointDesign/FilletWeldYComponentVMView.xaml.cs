@@ -21,13 +21,13 @@ namespace WPSMaker.View.Dialogs.JointDesign
         {
             // Throws unless DataContext is a YComponentVM.
             var dataContext = (YComponentVM) DataContext;
-            dataContext.HorizontalLineLength /= 1.2f;
+            dataContext.HorizontalLineLength /= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
 
         private void ScaleFactorPlus_ButtonClick(object sender, RoutedEventArgs e)
         {
             var dataContext = (YComponentVM)DataContext;
-            dataContext.HorizontalLineLength *= 1.2f;
+            dataContext.HorizontalLineLength *= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
     }
 }

@@ -24,8 +24,8 @@ namespace WPSMaker.View.Dialogs.JointDesign
             // leaving one side scaled.
             var component1VM = (FlangedPlateComponentVM) dataContext.Component1VM;
             var component2VM = (FlangedPlateComponentVM) dataContext.Component2VM;
-            component1VM.LeftExtensionLineLength /= 1.2f;
-            component2VM.LeftExtensionLineLength /= 1.2f;
+            component1VM.LeftExtensionLineLength /= ComponentBaseVM.SIZE_SCALEFACTOR;
+            component2VM.LeftExtensionLineLength /= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
 
         private void ScaleFactorPlus_ButtonClick(object sender, RoutedEventArgs e)
@@ -33,8 +33,8 @@ namespace WPSMaker.View.Dialogs.JointDesign
             var dataContext = (FlangedWeldJointDesignVM)DataContext;
             var component1VM = (FlangedPlateComponentVM)dataContext.Component1VM;
             var component2VM = (FlangedPlateComponentVM)dataContext.Component2VM;
-            component1VM.LeftExtensionLineLength *= 1.2f;
-            component2VM.LeftExtensionLineLength *= 1.2f;
+            component1VM.LeftExtensionLineLength *= ComponentBaseVM.SIZE_SCALEFACTOR;
+            component2VM.LeftExtensionLineLength *= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
     }
 }

@@ -25,8 +25,8 @@ namespace WPSMaker.View.Dialogs.JointDesign
             // length altered.
             var component1VM = (PlateComponentVM)jdsgVM.Component1VM;
             var component2VM = (PlateComponentVM)jdsgVM.Component2VM;
-            component1VM.Length /= 1.2f;
-            component2VM.Length /= 1.2f;
+            component1VM.Length /= ComponentBaseVM.SIZE_SCALEFACTOR;
+            component2VM.Length /= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
 
         private void ScaleFactorPlus_ButtonClick(object sender, RoutedEventArgs e)
@@ -34,8 +34,8 @@ namespace WPSMaker.View.Dialogs.JointDesign
             var jdsgVM = (OverlapWeldJointDesignVM)DataContext;
             var component1VM = (PlateComponentVM)jdsgVM.Component1VM;
             var component2VM = (PlateComponentVM)jdsgVM.Component2VM;
-            component1VM.Length *= 1.2f;
-            component2VM.Length *= 1.2f;
+            component1VM.Length *= ComponentBaseVM.SIZE_SCALEFACTOR;
+            component2VM.Length *= ComponentBaseVM.SIZE_SCALEFACTOR;
         }
     }
 }
