@@ -11,6 +11,7 @@ using WPSMaker.View.Editor;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using System;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager {
     public class DetailsForWeldingTableManager : TableManagerBase {
@@ -246,7 +247,7 @@ namespace WPSMaker.View.Controller.TableManager {
 
             // add a bottom margin, so that later added tables - or images - don't have to be limited in size to avoid collision
 
-            gridMgr.Grid.Margin = new Thickness(0, 0, 0, 15);
+            gridMgr.Grid.Margin = new Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
 
             return gridMgr.Grid;
         }

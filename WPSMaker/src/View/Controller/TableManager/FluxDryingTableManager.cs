@@ -8,6 +8,7 @@ using WPSMaker.Util;
 using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager {
     /// <summary>
@@ -105,7 +106,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 }
                 index++;
             }
-            tableManager.Grid.Margin = new Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return tableManager.Grid;
         }
 

@@ -11,6 +11,7 @@ using System.Windows;
 using WPSCommon.Util.Localization;
 using WPSMaker.Util;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -215,7 +216,7 @@ namespace WPSMaker.View.Controller.TableManager
                 j++;
             }
 
-            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, 15.0);
+            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return gridTableManager.Grid;
         }
 

@@ -8,6 +8,7 @@ using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -30,7 +31,7 @@ namespace WPSMaker.View.Controller.TableManager
             GridTableManager gridTableManager = new GridTableManager(pageLayoutSettings, new Grid(), 2, 3, 1, TableBorderType.FullGrid);
 
             // Spalte 1
-            gridTableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, 15);
+            gridTableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             Cell cell = new Cell(gridTableManager.Grid, styleSheet);
             LogoUC logoUC = new LogoUC();
             Binding logoBinding = new Binding("LogoBitmap");

@@ -9,6 +9,7 @@ using WPSMaker.Util;
 using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -151,7 +152,7 @@ namespace WPSMaker.View.Controller.TableManager
                 j++;
             }
 
-            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, 15.0);
+            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return gridTableManager.Grid;
         }
 

@@ -11,6 +11,7 @@ using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.ViewModel.JointDesignVMs;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -43,7 +44,7 @@ namespace WPSMaker.View.Controller.TableManager
             GenerateJointDesign(tableManager);
             GenerateWeldBuildup(tableManager);
 
-            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
 
             return tableManager.Grid;
         }

@@ -8,6 +8,7 @@ using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Editor;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -78,7 +79,7 @@ namespace WPSMaker.View.Controller.TableManager
             cell.ApplyStyleTags();
             gridTableManager[1, 0] = cell;
 
-            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, 15.0);
+            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             
             return gridTableManager.Grid;
         }

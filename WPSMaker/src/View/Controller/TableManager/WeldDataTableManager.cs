@@ -8,6 +8,7 @@ using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -70,7 +71,7 @@ namespace WPSMaker.View.Controller.TableManager
                     }
                 }
             }
-            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
 
             return tableManager.Grid;
         }
