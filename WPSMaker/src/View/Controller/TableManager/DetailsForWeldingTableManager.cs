@@ -62,7 +62,7 @@ namespace WPSMaker.View.Controller.TableManager {
 
             // Grid rows are the drawn content rows plus the title row and the column-name row.
             // Content row k therefore goes to grid row k + 2.
-            GridTableManager gridMgr = new GridTableManager(this.pageLayoutSettings, new Grid(), rowsToDraw.Count + 2, UsedColumns.Count, 1, TableBorderType.HeaderAndColumnsWithoutTitle); // two rows for the header
+            GridTableManager gridMgr = new GridTableManager(this.pageLayoutSettings, new Grid(), rowsToDraw.Count + 2, UsedColumns.Count, Table.TABLE_BORDER_THICKNESS, TableBorderType.HeaderAndColumnsWithoutTitle); // two rows for the header
 
             Cell cell = new Cell(gridMgr.Grid, styleSheet, new HeaderTextBlock(DocumentLocalizer.Instance.LocalizeWithHypenInfo("DetailsForWelding")));
             // The title spans the first three columns. PassFromTo and Process are always present,

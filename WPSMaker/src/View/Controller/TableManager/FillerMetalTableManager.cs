@@ -40,7 +40,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
             var description = new Cell(tableManager.Grid, styleSheet, new HeaderTextBlock(DocumentLocalizer.Instance.LocalizeWithHypenInfo("FillerMetal")));
             // The title spans the first two columns. That leaves the rest of row 0 empty above the
             // headers.

@@ -6,6 +6,7 @@ using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -25,7 +26,7 @@ namespace WPSMaker.View.Controller.TableManager
         {
             // The outer grid has two rows and three columns; each column holds one role's date and
             // signature.
-            GridTableManager gridTableManager = new GridTableManager(pageLayoutSettings, new Grid(), 2, 3, 1, TableBorderType.FullGrid);
+            GridTableManager gridTableManager = new GridTableManager(pageLayoutSettings, new Grid(), 2, 3, Table.TABLE_BORDER_THICKNESS, TableBorderType.FullGrid);
             List<string> parameterNames = new List<string>();
             parameterNames.Add("FooterCreatedDate");
             parameterNames.Add("FooterCreatedSignature");

@@ -83,7 +83,7 @@ namespace WPSMaker.View.Controller.TableManager
                                                                     new Grid(),
                                                                     (toRowIdx - fromRowIdx) + NHeaderRows,
                                                                     UsedColumns.Count,
-                                                                    1.0,
+                                                                    Table.TABLE_BORDER_THICKNESS,
                                                                     TableBorderType.HeaderAndColumnsWithoutTitle
                                                                     );
 

@@ -28,7 +28,7 @@ namespace WPSMaker.View.Controller.TableManager
         {
             // Two rows by three columns: logo, title and designation, then number, revision and
             // page info.
-            GridTableManager gridTableManager = new GridTableManager(pageLayoutSettings, new Grid(), 2, 3, 1, TableBorderType.FullGrid);
+            GridTableManager gridTableManager = new GridTableManager(pageLayoutSettings, new Grid(), 2, 3, Table.TABLE_BORDER_THICKNESS, TableBorderType.FullGrid);
 
             // Spalte 1
             gridTableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);

@@ -65,7 +65,7 @@ namespace WPSMaker.View.Controller.TableManager
                                                                     new Grid(),
                                                                     (toRowIdx - fromRowIdx) + 1,
                                                                     2,
-                                                                    1.0,
+                                                                    Table.TABLE_BORDER_THICKNESS,
                                                                     TableBorderType.ColumnsWithoutTitle
                                                                     );
 

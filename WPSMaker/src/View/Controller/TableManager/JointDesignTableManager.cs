@@ -33,7 +33,7 @@ namespace WPSMaker.View.Controller.TableManager
         {
             // Four rows by three columns, with column 1 a fixed 40-unit gap between the joint
             // design and weld buildup columns.
-            GridTableManager tableManager = new GridTableManager(pageLayoutSettings, new Grid(), 4, 3, 1, TableBorderType.HeaderAndColumnsWithoutTitle);
+            GridTableManager tableManager = new GridTableManager(pageLayoutSettings, new Grid(), 4, 3, Table.TABLE_BORDER_THICKNESS, TableBorderType.HeaderAndColumnsWithoutTitle);
             tableManager.SetColumWidth(0, "*");
             tableManager.SetColumWidth(1, "40");
             tableManager.SetColumWidth(2, "*");

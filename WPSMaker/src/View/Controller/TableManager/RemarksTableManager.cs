@@ -56,7 +56,7 @@ namespace WPSMaker.View.Controller.TableManager
                                                                     new Grid(),
                                                                     2,
                                                                     1,
-                                                                    1.0,
+                                                                    Table.TABLE_BORDER_THICKNESS,
                                                                     TableBorderType.ColumnsWithoutTitle
                                                                     );
 

@@ -49,7 +49,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
 
             // Each gas title stands over the first of its columns and spans all of them.
             foreach (var gasGroup in tableTitles) {

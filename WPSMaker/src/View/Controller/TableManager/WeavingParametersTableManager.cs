@@ -41,7 +41,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
             var description = new Cell(tableManager.Grid, styleSheet, new HeaderTextBlock(DocumentLocalizer.Instance.LocalizeWithHypenInfo("WeavingParameters")));
             Grid.SetColumnSpan(description, Math.Min(2, UsedColumns.Count));
             description.StyleTags.Add("TableDescription");
