@@ -104,7 +104,7 @@ namespace WPSMaker.View.Controller.TableManager {
 
                 for (int columnIdx = 0; columnIdx < UsedColumns.Count; columnIdx++) {
                     string UsedColumn = UsedColumns[columnIdx];
-                    Cell cellMgr = new Cell(gridMgr.Grid, styleSheet, null);
+                    Cell contentCell = new Cell(gridMgr.Grid, styleSheet, null);
                     ParameterVM pv = null;
                     StackPanel sp = new StackPanel();
                     // Layer-level values (pass, positions, pass type, process) appear only on the
@@ -196,10 +196,10 @@ namespace WPSMaker.View.Controller.TableManager {
                             } else if (firstRowOfLayer && UsedColumn == "HeatInputInKJPerCM") {
                                 // Heat input is shown only when the welding current it relates to
                                 // is visible.
-                                var eele = ModelTreeHelper.GetParameterVMbyParameterGroupNameAndParameterName("ElectricalParameters", "WeldingCurrent", weldingProcessVM.ParameterGroupVMs);
-                                var paP = ModelTreeHelper.GetParameterVMForName("HeatInput", weldingProcessVM.ParameterVMs);
-                                if (!eele.Hidden) {
-                                    sp.Children.Add(new ParameterVMValueTextUC(paP, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center));
+                                var weldingCurrentPVM = ModelTreeHelper.GetParameterVMbyParameterGroupNameAndParameterName("ElectricalParameters", "WeldingCurrent", weldingProcessVM.ParameterGroupVMs);
+                                var heatInputPVM = ModelTreeHelper.GetParameterVMForName("HeatInput", weldingProcessVM.ParameterVMs);
+                                if (!weldingCurrentPVM.Hidden) {
+                                    sp.Children.Add(new ParameterVMValueTextUC(heatInputPVM, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center));
                                 }
                             }
                         } else if (manElectricalPVM != null) {
@@ -229,19 +229,19 @@ namespace WPSMaker.View.Controller.TableManager {
                                 ptPanel.Children.Add(new ParameterVMValueTextUC(burnoffPVM, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center));
                                 sp.Children.Add(ptPanel);
                             } else if (firstRowOfLayer && UsedColumn == "HeatInputInKJPerCM") {
-                                var eele = ModelTreeHelper.GetParameterVMbyParameterGroupNameAndParameterName("ManualElectricalParameters", "WeldingCurrent", weldingProcessVM.ParameterGroupVMs);
-                                var paP = ModelTreeHelper.GetParameterVMForName("HeatInput", weldingProcessVM.ParameterVMs);
-                                if (!eele.Hidden) {
-                                    sp.Children.Add(new ParameterVMValueTextUC(paP, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center));
+                                var weldingCurrentPVM = ModelTreeHelper.GetParameterVMbyParameterGroupNameAndParameterName("ManualElectricalParameters", "WeldingCurrent", weldingProcessVM.ParameterGroupVMs);
+                                var heatInputPVM = ModelTreeHelper.GetParameterVMForName("HeatInput", weldingProcessVM.ParameterVMs);
+                                if (!weldingCurrentPVM.Hidden) {
+                                    sp.Children.Add(new ParameterVMValueTextUC(heatInputPVM, isPrinting, useDarkFieldHighlightColor, TextAlignment.Center));
                                 }
                             }
                         }
                     }
-                    cellMgr.CellContent = sp;
-                    cellMgr.StyleTags.Add("TableContent");
-                    cellMgr.ApplyStyleTags();
+                    contentCell.CellContent = sp;
+                    contentCell.StyleTags.Add("TableContent");
+                    contentCell.ApplyStyleTags();
                     // The offset of two skips the title row and the column-name row.
-                    gridMgr[rowIdx + 2, columnIdx] = cellMgr;
+                    gridMgr[rowIdx + 2, columnIdx] = contentCell;
                 }
             }
 
@@ -278,7 +278,7 @@ namespace WPSMaker.View.Controller.TableManager {
             this.UsedColumns.Add("Process");
 
             foreach (LayerVM layerVM in origLayerVMs) {
-                bool noChangingParametersUsed = false;
+                bool splitIntoElectrodeRows = false;
 
                 if (!ModelTreeHelper.GetParameterVMForName("WeldingPositions", layerVM.ParameterVMs).Hidden) {
                     // InsertElementIfNew keeps each column name once even when many layers show
@@ -305,7 +305,7 @@ namespace WPSMaker.View.Controller.TableManager {
                         // ElectrodeNumber parameter is split into one row per ElectricalParameters
                         // group, even when that number itself is hidden.
                         var elNParam = ModelTreeHelper.FindParameterVMForName("ElectrodeNumber", electricalPVM.ParameterVMs);
-                        if (elNParam != null) noChangingParametersUsed = true;
+                        if (elNParam != null) splitIntoElectrodeRows = true;
                         if (elNParam != null && !elNParam.Hidden) {
                             ContainerUtil.InsertElementIfNew("ElectrodeNumber", UsedColumns);
                         }
@@ -356,7 +356,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 }
 
                 // Without electrode numbers, a layer is exactly one layer-level row.
-                if (noChangingParametersUsed == false) {
+                if (splitIntoElectrodeRows == false) {
                     rows.Add(new Tuple<LayerVM, ParameterGroupVM, bool>(layerVM, null, true));
                 } else {
                     // This branch is reached only when the layer has a welding process, because
