@@ -36,12 +36,12 @@ namespace WPSMaker.View.Controller.TableManager
             parameterNames.Add("FooterReleasedSignature");
 
             int idx = 0;
-            // Six names fill three columns of two rows, so nSigns picks the column and nCols the
+            // Six names fill three columns of two rows, so nSigns picks the column and nRows the
             // row. Adding a seventh name is skipped by the idx check unless the grid and loop
             // bounds grow.
             for (int nSigns = 0; nSigns < 3; nSigns++)
             {
-                for (int nCols = 0; nCols < 2; nCols++)
+                for (int nRows = 0; nRows < 2; nRows++)
                 {
                     if (idx < parameterNames.Count)
                     {
@@ -68,7 +68,7 @@ namespace WPSMaker.View.Controller.TableManager
                         // border it like any other cell.
                         Cell gridTableManagerCellTab = new Cell(gridTableManager.Grid, styleSheet);
                         gridTableManagerCellTab.CellContent = gridTableManagerCell.Grid;
-                        gridTableManager[nCols, nSigns] = gridTableManagerCellTab;
+                        gridTableManager[nRows, nSigns] = gridTableManagerCellTab;
                     }
                 }
             }

@@ -70,11 +70,11 @@ namespace WPSMaker.View.Controller.TableManager
             cell.ApplyStyleTags();
             gridTableManager[0, 0] = cell;
 
-            RemarksRichTextUC htuc = new RemarksRichTextUC(remarksVM, isPrinting, useDarkFieldHighlightColor);
+            RemarksRichTextUC remarksUC = new RemarksRichTextUC(remarksVM, isPrinting, useDarkFieldHighlightColor);
             // The editor provider is given the same control it edits, so edits go back to
             // remarksVM.
-            htuc.EditorProvider = new RemarksRichTextEditorUCProvider(remarksVM, htuc);
-            cell = new Cell(gridTableManager.Grid, styleSheet, htuc);
+            remarksUC.EditorProvider = new RemarksRichTextEditorUCProvider(remarksVM, remarksUC);
+            cell = new Cell(gridTableManager.Grid, styleSheet, remarksUC);
             cell.StyleTags.Add("TableContent");
             cell.ApplyStyleTags();
             gridTableManager[1, 0] = cell;
