@@ -86,17 +86,17 @@ namespace WPSMaker.View.Editor
         {
             if (e.NewValue != null)
             {
-                ProcessNumberEditorUC controller = (ProcessNumberEditorUC)d;
-                if (controller.LayerVM.WeldingProcessVM == null || 
-                     controller.LayerVM.WeldingProcessVM.Number != ((ProcessItem)e.NewValue).Number)
+                ProcessNumberEditorUC editor = (ProcessNumberEditorUC)d;
+                if (editor.LayerVM.WeldingProcessVM == null || 
+                     editor.LayerVM.WeldingProcessVM.Number != ((ProcessItem)e.NewValue).Number)
                 {                           
                     try                             
                     {
-                        WpsDocumentLogic.SetWeldingProcessForLayer(controller.LayerVM.Layer, ((ProcessItem)e.NewValue).Number, controller.wpsDocAction);                       
+                        WpsDocumentLogic.SetWeldingProcessForLayer(editor.LayerVM.Layer, ((ProcessItem)e.NewValue).Number, editor.wpsDocAction);                       
                         if (e.NewValue != e.OldValue)
                         {
 							// Changing the welding process may change the availability of menu items, so we need to adapt that.
-                            controller.wpsDocAction.WeldingProcessChanged();
+                            editor.wpsDocAction.WeldingProcessChanged();
                         }
                     }
                     catch (Exception)

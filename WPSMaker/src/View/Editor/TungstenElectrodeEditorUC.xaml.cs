@@ -95,27 +95,27 @@ namespace WPSMaker.View.Editor
         /// </summary>
         private static void OnSelectedTextChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            TungstenElectrodeEditorUC obj = (TungstenElectrodeEditorUC)d;
-            ComboBox cb = obj.CbxElectrodes;
+            TungstenElectrodeEditorUC editor = (TungstenElectrodeEditorUC)d;
+            ComboBox cb = editor.CbxElectrodes;
             // A negative index means the text does not match any list entry, so the free text is
             // stored as given.
             if (cb.SelectedIndex >= 0)
             {
-                cb.Text = obj.ItemsSource[cb.SelectedIndex].Symbol;
+                cb.Text = editor.ItemsSource[cb.SelectedIndex].Symbol;
                 // The value is only written when it differs, to avoid needless change
                 // notifications.
-                if ((string)obj.ParameterVM.NativeFirstValue != cb.Text)
+                if ((string)editor.ParameterVM.NativeFirstValue != cb.Text)
                 {
-                    obj.ParameterVM.NativeFirstValue = cb.Text;
+                    editor.ParameterVM.NativeFirstValue = cb.Text;
                 }
             }
-            else if (obj.ParameterVM.NativeFirstValue != e.NewValue)
+            else if (editor.ParameterVM.NativeFirstValue != e.NewValue)
             {
-                obj.ParameterVM.NativeFirstValue = e.NewValue;
+                editor.ParameterVM.NativeFirstValue = e.NewValue;
             }
             // Raised on every path so that displays bound to "Value" refresh even when nothing was
             // assigned.
-            obj.ParameterVM.RaisePropertyChanged("Value");
+            editor.ParameterVM.RaisePropertyChanged("Value");
         }
 
         /// <summary>
