@@ -188,11 +188,11 @@ namespace WPSMaker.View.Dialogs.JointDesign.CadEditor
                 var xmlDoc = new System.Xml.XmlDocument();
                 xmlDoc.Load(str);
 
-                var test = xmlDoc.SelectSingleNode("//Output/@changed");
+                var changedAttribute = xmlDoc.SelectSingleNode("//Output/@changed");
 
                 // The comparison is case-sensitive, so only the exact value "true" counts as
                 // changed.
-                return test.Value == "true";
+                return changedAttribute.Value == "true";
             }            
         }
 
