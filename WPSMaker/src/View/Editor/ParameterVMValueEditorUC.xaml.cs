@@ -31,19 +31,16 @@ namespace WPSMaker.View.Editor
                 // we can't reuse the same object in two different parents
                 if (ParameterVM.TextBoxValueVisibility == Visibility.Visible)
                 {
-                    UIElement txBValue = (TextBox) this.Resources["TxBValue"];
-                    this.Root.Children.Add(txBValue);
+                    this.Root.Children.Add((TextBox) this.Resources["TxBValue"]);
                 }
                 else if (ParameterVM.ComboBoxValueVisibility == Visibility.Visible)
                 {
-                    UIElement cbxValue = (ComboBox) this.Resources["CoBValue"];
-                    this.Root.Children.Add(cbxValue);
+                    this.Root.Children.Add((ComboBox) this.Resources["CoBValue"]);
                 }              
             }
             else if (ParameterVM.TypeEquals("Date"))
             {
-                UIElement datePicker = (DatePicker) this.Resources["DatePickerValue"];
-                this.Root.Children.Add(datePicker);
+                this.Root.Children.Add((DatePicker) this.Resources["DatePickerValue"]);
             }
             else if (parameterVM.TypeEquals("Position"))
             {
