@@ -59,9 +59,9 @@ namespace WPSMaker.View.ViewModel
             // These top-level groups have no metal of their own and no empty subgroup. Each gets
             // one placeholder row so it still shows in the tree. A father of an empty subgroup is
             // left out here because the next loop already adds a row for it.
-            IEnumerable<BaseMetalGroup> groupsWithBaseMetal = baseMetalGroups.Except(joinedList.Select(e => e.BaseMetalGroup)).Except(subGroupsWithoutBaseMetal.Select(e => e.FatherGroup));
+            IEnumerable<BaseMetalGroup> groupsWithoutBaseMetal = baseMetalGroups.Except(joinedList.Select(e => e.BaseMetalGroup)).Except(subGroupsWithoutBaseMetal.Select(e => e.FatherGroup));
 
-            foreach (BaseMetalGroup group in groupsWithBaseMetal)
+            foreach (BaseMetalGroup group in groupsWithoutBaseMetal)
             {
                 joinedList.Add(new BaseMetalGroupJoinElement() { BaseMetalGroup = group });
             }

@@ -14,7 +14,7 @@ namespace WPSMaker.View.ViewModel
 	{
 		#region Revit graph layout ============ Private variables ===========
 
-		WpsDocumentVM _wpsDocument;	//WPS in which this jiont is
+		WpsDocumentVM _wpsDocumentVM;	//WPS in which this jiont is
 		WPSMaker.View.Controller.WpsDocumentBuilder wpsDocumentBuilder;
 		RemarksVM _remarkVM;
 		JointDesignVMs.JointDrawingVM _jointDrawingVM;
@@ -25,14 +25,14 @@ namespace WPSMaker.View.ViewModel
 
 		public WpsDocumentVM wpsDocumentVM
 		{
-			get { return _wpsDocument; }
-			private set { _wpsDocument = value; }
+			get { return _wpsDocumentVM; }
+			private set { _wpsDocumentVM = value; }
 		}
 		public WPSMaker.Domain.JointData Joint { get; private set; }
 
 		public JointDataVM(WPSMaker.Domain.JointData jointData, WpsDocumentVM wpsDocumentVM, WPSMaker.View.Controller.WpsDocumentBuilder wpsDocumentBuilder)
 		{
-			this._wpsDocument = wpsDocumentVM;
+			this._wpsDocumentVM = wpsDocumentVM;
 			this.wpsDocumentBuilder = wpsDocumentBuilder;
 			this.Joint = jointData;
 			this.RemarkVM = new RemarksVM(jointData.Remark, wpsDocumentVM);

@@ -63,19 +63,19 @@ namespace WPSMaker.View.ViewModel
 
         bool AskDeleteWeldBuildup()
         {
-            bool empty = true;
+            bool delete = true;
             // The prompt appears only when segments, a bitmap or a joint drawing exist; otherwise
             // clearing goes ahead without asking.
             if (JointDrawingVM.WBSegments.Count > 0 || JointDrawingVM.DrawingWBBmp != null || JointDrawingVM.DrawingJDDxf != null)
             {
-                empty = System.Windows.MessageBox.Show(
+                delete = System.Windows.MessageBox.Show(
                     LocalizationManager.Instance.Localize("AskDeleteWeldBuildup"),
                     LocalizationManager.Instance.Localize("WPSMaker"),
                     System.Windows.MessageBoxButton.YesNo,
                     System.Windows.MessageBoxImage.Question) == System.Windows.MessageBoxResult.Yes;
             }
             // True means the clear may go ahead: either nothing was there, or the user chose Yes.
-            return empty;
+            return delete;
         }
 
         // --------------------------------------------------

@@ -419,9 +419,9 @@ namespace WPSMaker.View.ViewModel
                     WpsDocument.DocumentSettings.Display.ProcessAsNumber = value;
                     // Only the first layer is asked to refresh. If there are no layers, nothing is
                     // refreshed, but the setting is still stored.
-                    var temp = JointDataVM.LayerVMs.FirstOrDefault();
-                    if (temp != null)
-                        temp.UpdateWeldDataWeldingProcess();
+                    var firstLayerVM = JointDataVM.LayerVMs.FirstOrDefault();
+                    if (firstLayerVM != null)
+                        firstLayerVM.UpdateWeldDataWeldingProcess();
                     OnPropertyChanged("IsDisplayProcessAsNumber");
                 }
             }

@@ -8,8 +8,8 @@ namespace WPSMaker.View.ViewModel.JointDesignVMs
 	/// </summary>
 	class IComponentVM : ComponentBaseVM
 	{
-		public IComponentVM(IComponent openPlateComponent)
-			: base((ComponentBase)openPlateComponent)
+		public IComponentVM(IComponent component)
+			: base((ComponentBase)component)
 		{
 		}
 
