@@ -168,7 +168,7 @@ namespace WPSMaker.View.ViewModel
                         // Space-separated terms are ANDed, case-insensitively; consecutive spaces
                         // give empty terms, which match everything.
                         string[] searchItems = filterString.Split(' ');
-                        Predicate<TreeNode<Gas>> isTreeNodeParseable = (n => {
+                        Predicate<TreeNode<Gas>> nodeFilter = (n => {
                             bool result = true;
                             foreach (var item in searchItems)
                             {
@@ -181,7 +181,7 @@ namespace WPSMaker.View.ViewModel
                             return result;
                         });
 
-                        Predicate<Gas> isGasParseable = (n =>
+                        Predicate<Gas> itemFilter = (n =>
                         {
                             bool result = true;
                             foreach (var item in searchItems)
@@ -192,7 +192,7 @@ namespace WPSMaker.View.ViewModel
                             return result;
                         });
 
-                        this.GasesHierarchy.Filter(isTreeNodeParseable, isGasParseable);
+                        this.GasesHierarchy.Filter(nodeFilter, itemFilter);
                     });
                 }
                 return filterCmd;
