@@ -8,6 +8,7 @@ using WPSMaker.Util;
 using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager {
     /// <summary>
@@ -33,7 +34,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
             // When only one of the two groups is in use, one title covers the start of the table.
             if (tableTitles.Count == 1) {
                 var description = new Cell(tableManager.Grid, styleSheet, new HeaderTextBlock(DocumentLocalizer.Instance.LocalizeWithHypenInfo(tableTitles[0])));
@@ -105,7 +106,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 }
                 index++;
             }
-            tableManager.Grid.Margin = new Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return tableManager.Grid;
         }
 

@@ -11,6 +11,7 @@ using System.Windows;
 using WPSCommon.Util.Localization;
 using WPSMaker.Util;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -82,7 +83,7 @@ namespace WPSMaker.View.Controller.TableManager
                                                                     new Grid(),
                                                                     (toRowIdx - fromRowIdx) + NHeaderRows,
                                                                     UsedColumns.Count,
-                                                                    1.0,
+                                                                    Table.TABLE_BORDER_THICKNESS,
                                                                     TableBorderType.HeaderAndColumnsWithoutTitle
                                                                     );
 
@@ -215,7 +216,7 @@ namespace WPSMaker.View.Controller.TableManager
                 j++;
             }
 
-            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, 15.0);
+            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return gridTableManager.Grid;
         }
 

@@ -11,6 +11,7 @@ using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
 using WPSMaker.ViewModel.JointDesignVMs;
 using WPSMaker.Domain;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -32,7 +33,7 @@ namespace WPSMaker.View.Controller.TableManager
         {
             // Four rows by three columns, with column 1 a fixed 40-unit gap between the joint
             // design and weld buildup columns.
-            GridTableManager tableManager = new GridTableManager(pageLayoutSettings, new Grid(), 4, 3, 1, TableBorderType.HeaderAndColumnsWithoutTitle);
+            GridTableManager tableManager = new GridTableManager(pageLayoutSettings, new Grid(), 4, 3, Table.TABLE_BORDER_THICKNESS, TableBorderType.HeaderAndColumnsWithoutTitle);
             tableManager.SetColumWidth(0, "*");
             tableManager.SetColumWidth(1, "40");
             tableManager.SetColumWidth(2, "*");
@@ -43,7 +44,7 @@ namespace WPSMaker.View.Controller.TableManager
             GenerateJointDesign(tableManager);
             GenerateWeldBuildup(tableManager);
 
-            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new System.Windows.Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
 
             return tableManager.Grid;
         }

@@ -8,6 +8,7 @@ using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Editor;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager
 {
@@ -55,7 +56,7 @@ namespace WPSMaker.View.Controller.TableManager
                                                                     new Grid(),
                                                                     2,
                                                                     1,
-                                                                    1.0,
+                                                                    Table.TABLE_BORDER_THICKNESS,
                                                                     TableBorderType.ColumnsWithoutTitle
                                                                     );
 
@@ -69,16 +70,16 @@ namespace WPSMaker.View.Controller.TableManager
             cell.ApplyStyleTags();
             gridTableManager[0, 0] = cell;
 
-            RemarksRichTextUC htuc = new RemarksRichTextUC(remarksVM, isPrinting, useDarkFieldHighlightColor);
+            RemarksRichTextUC remarksUC = new RemarksRichTextUC(remarksVM, isPrinting, useDarkFieldHighlightColor);
             // The editor provider is given the same control it edits, so edits go back to
             // remarksVM.
-            htuc.EditorProvider = new RemarksRichTextEditorUCProvider(remarksVM, htuc);
-            cell = new Cell(gridTableManager.Grid, styleSheet, htuc);
+            remarksUC.EditorProvider = new RemarksRichTextEditorUCProvider(remarksVM, remarksUC);
+            cell = new Cell(gridTableManager.Grid, styleSheet, remarksUC);
             cell.StyleTags.Add("TableContent");
             cell.ApplyStyleTags();
             gridTableManager[1, 0] = cell;
 
-            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, 15.0);
+            gridTableManager.Grid.Margin = new Thickness(0.0, 0.0, 0.0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             
             return gridTableManager.Grid;
         }

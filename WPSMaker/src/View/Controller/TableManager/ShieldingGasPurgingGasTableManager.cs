@@ -9,6 +9,7 @@ using WPSMaker.Util;
 using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager {
     /// <summary>
@@ -48,7 +49,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
 
             // Each gas title stands over the first of its columns and spans all of them.
             foreach (var gasGroup in tableTitles) {
@@ -94,7 +95,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 }
                 index++;
             }
-            tableManager.Grid.Margin = new Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return tableManager.Grid;
         }
 

@@ -8,6 +8,7 @@ using WPSMaker.Util;
 using WPSMaker.View.Controller.Util;
 using WPSMaker.View.Styling.StyleInstruction;
 using WPSMaker.ViewModel;
+using Table = WPSCommon.Util.ResourceValues.Table;
 
 namespace WPSMaker.View.Controller.TableManager {
     /// <summary>
@@ -40,7 +41,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 tableBorderType: TableBorderType.HeaderAndColumnsWithoutTitle,
                 rowCount: toRowIdx - fromRowIdx + NHeaderRows,
                 columnCount: UsedColumns.Count,
-                borderThickness: 1);
+                borderThickness: Table.TABLE_BORDER_THICKNESS);
             var description = new Cell(tableManager.Grid, styleSheet, new HeaderTextBlock(DocumentLocalizer.Instance.LocalizeWithHypenInfo("WeavingParameters")));
             Grid.SetColumnSpan(description, Math.Min(2, UsedColumns.Count));
             description.StyleTags.Add("TableDescription");
@@ -73,7 +74,7 @@ namespace WPSMaker.View.Controller.TableManager {
                 }
                 index++;
             }
-            tableManager.Grid.Margin = new Thickness(0, 0, 0, 15);
+            tableManager.Grid.Margin = new Thickness(0, 0, 0, Table.VERTICAL_TABLE_MARGIN_THICKNESS);
             return tableManager.Grid;
         }
 
