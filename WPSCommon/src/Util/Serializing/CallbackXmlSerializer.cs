@@ -26,11 +26,7 @@ namespace WPSCommon.Util.Serializing
 
         protected override object Deserialize(XmlSerializationReader reader)
         {
-            object o = base.Deserialize(reader);
-            IXmlDeserializationCallback callback = o as IXmlDeserializationCallback;
-            if (callback != null)
-                callback.OnXmlDeserialization(this);
-            return o;
+            return NotifyDeserialized(base.Deserialize(reader));
         }
 
         public new object Deserialize(Stream stream) { return NotifyDeserialized(base.Deserialize(stream)); }
