@@ -73,6 +73,8 @@ Public Class Kehlnaht
         Dim usedFont2 As Font = New Font("Arial", 18)
 
         If CType(Nahtparameter(24), Double) = 1 Then
+            usedFont.Dispose()
+            usedFont2.Dispose()
             usedFont = New Font("Arial", 42)
             usedFont2 = New Font("Arial", 74)
         End If
@@ -214,13 +216,13 @@ Public Class Kehlnaht
         matrix.RotateAt(90, origin, Drawing2D.MatrixOrder.Append)
         g.Transform = matrix
 
+        Spaltmass = Spaltmass * 2
         If Spaltmass <> 0 And CType(Nahtparameter(29), Boolean) = False Then
-            ' The field is doubled here, so Spaltmass * mf / 2 below spans the full entered gap.
+            ' The field is doubled just above, so Spaltmass * mf / 2 below spans the full entered gap.
             ' For example, gap 2 and mf 10 give Spaltmass 4 and a 20 unit offset, and the label
-            ' divides by 2 again to print 2. The doubling happens only when the gap is nonzero and
-            ' dimensions are shown, and every later line reads the changed field. Each call
+            ' divides by 2 again to print 2. The doubling happens on every call, and every later
+            ' line reads the changed field. Each call
             ' reloads it from index 2, so it does not grow across calls.
-            Spaltmass = Spaltmass * 2
             'Spaltmaß
             g.DrawLine(dPen, x0 - Spaltmass * mf / 2, y0 + ((mf * Dickemass1) / 2) + 5, x0 - Spaltmass * mf / 2, y0 + ((mf * Dickemass1) / 2) + (dymass * mf) + 40)
             g.DrawLine(dPen, x0, y0 + ((mf * Dickemass1) / 2) + 5, x0, y0 + ((mf * Dickemass1) / 2) + (dymass * mf) + 40)
@@ -344,7 +346,7 @@ Public Class Kehlnaht
             g.DrawString(rad1o, usedFont, textfarbe, x0 - Spaltmass * mf / 2 - Math.Cos(deg2rad(45)) * rad1o * mf, y0 - ((mf * Dickemass1) / 2) + (nm1 * mf) - (st1 * mf / 2) - 10 - (rad1o * mf * Math.Sin(deg2rad(45))))
         End If
 
-        If rad1o > 0 And Nahtart1 = "DU" And CType(Nahtparameter(29), Boolean) = False Then
+        If rad1u > 0 And Nahtart1 = "DU" And CType(Nahtparameter(29), Boolean) = False Then
             g.DrawLine(hPen, CType(x0 - Spaltmass / 2 * mf - Math.Cos(deg2rad(45)) * rad1u * mf, Integer), CType(y0 + ((Dickemass1 / 2) * mf) - (Dickemass1 * mf) + (nm1 * mf) + (st1 * mf / 2) + (rad1u * mf) - (rad1u * mf * Math.Sin(deg2rad(45))), Integer), CType(x0 - Spaltmass / 2 * mf, Single), CType(y0 + ((Dickemass1 / 2) * mf) - (Dickemass1 * mf) + (nm1 * mf) + (st1 * mf / 2) + (rad1u * mf), Single))
 
 
@@ -480,6 +482,17 @@ Public Class Kehlnaht
         matrix.Scale(1 / Nahtparameter(30), 1 / Nahtparameter(30))
         matrix.RotateAt(-1 * alf, origin, Drawing2D.MatrixOrder.Append)
         g.Transform = matrix
+        usedFont.Dispose()
+        usedFont2.Dispose()
+        sPen.Dispose()
+        aPen.Dispose()
+        hPen.Dispose()
+        dPen.Dispose()
+        rPen.Dispose()
+        p1Pen.Dispose()
+        arrCap.Dispose()
+        arrPath.Dispose()
+        matrix.Dispose()
 
         ' The result is a Decimal array. The first element is y0, the second is always 400, and
         ' the rest are always zero.
