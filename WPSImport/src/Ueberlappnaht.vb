@@ -68,8 +68,10 @@ Public Class Ueberlappnaht
 
         'wenn gedruckt werden soll
         If Nahtparameter(24) = 1 Then
+            TextFont_flue.Dispose()
             TextFont_flue = New System.Drawing.Font("Arial", 42)
 
+            TextFont_cm.Dispose()
             TextFont_cm = New System.Drawing.Font("Arial", 74)
         End If
 
@@ -182,6 +184,18 @@ Public Class Ueberlappnaht
         drawmatrix.RotateAt(-1 * alf, RotPoint, Drawing2D.MatrixOrder.Append)
 
         g.Transform = drawmatrix
+
+        TextFont_flue.Dispose()
+        TextFont_cm.Dispose()
+        MyPen.Dispose()
+        hilfsPen.Dispose()
+        hilfsPen2.Dispose()
+        hilfsPen3.Dispose()
+        hilfsPen4.Dispose()
+        drehachse.Dispose()
+        arrowcap.Dispose()
+        mypath.Dispose()
+        drawmatrix.Dispose()
         'Liste für Wärmeberechnung
         Return New Decimal() {y0, 400, 0, 0, 0, 0}
 
