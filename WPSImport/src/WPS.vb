@@ -165,6 +165,10 @@ Public Class WPS
 
             End If
         End If
+
+        locatefont.Dispose()
+        rectpen.Dispose()
+        g.Dispose()
     End Sub
 
     ''' <summary>
