@@ -72,6 +72,8 @@ Public Class Ecknaht
         ' A value of 1 at index 24 switches to 42/74 pt fonts instead of 10/18 pt. The fixed pixel
         ' offsets below stay the same.
         If CType(Nahtparameter(24), Double) = 1 Then
+            textfont.Dispose()
+            nahtbeizifferfont.Dispose()
             textfont = New Font("Arial", 42)
             nahtbeizifferfont = New Font("Arial", 74)
         End If
@@ -273,6 +275,18 @@ Public Class Ecknaht
         uebergangsmatrix.Scale(CType(1 / Nahtparameter(30), Single), CType(1 / Nahtparameter(30), Single))
         uebergangsmatrix.RotateAt(-1 * alf, Drehpunkt, Drawing2D.MatrixOrder.Append)
         g.Transform = uebergangsmatrix
+
+        textfont.Dispose()
+        nahtbeizifferfont.Dispose()
+        Hauptpen.Dispose()
+        Masspen.Dispose()
+        Skizzenpen.Dispose()
+        Hilfspen.Dispose()
+        Formatpen.Dispose()
+        Verdeckt.Dispose()
+        arrowcap.Dispose()
+        pfad.Dispose()
+        uebergangsmatrix.Dispose()
 
         ' The first value is y0 plus plate 1's full thickness in pixels. The second is a fixed 400
         ' and the remaining values are always 0.
