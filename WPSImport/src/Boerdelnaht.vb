@@ -28,6 +28,8 @@ Public Class Boerdelnaht
 
         'wenn gedruckt werden soll
         If Nahtparameter(24) = 1 Then
+            unmbfont.Dispose()
+            nummerfont.Dispose()
             unmbfont = New Font("Arial", 42)
             nummerfont = New Font("Arial", 74)
         End If
@@ -109,6 +111,16 @@ Public Class Boerdelnaht
 
         ' Rückstellen der Transformation
         g.Transform = alteTransformation
+        unmbfont.Dispose()
+        nummerfont.Dispose()
+        p.Dispose()
+        pduenn.Dispose()
+        pduenn2.Dispose()
+        pdoll.Dispose()
+        C_Arrow.Dispose()
+        P_Arrow.Dispose()
+        matrix.Dispose()
+        alteTransformation.Dispose()
 
         ' y0 is where the flange tops and the seam lie.
         Return New Decimal() {y0, 400, 0, 0, 0, 0}

@@ -75,6 +75,8 @@ Public Class Rohr
         Dim bf As New Font("Arial", 18)
         ' An index 24 value of 1 switches both fonts to the larger sizes.
         If Nahtparameter(24) = 1 Then
+            cf.Dispose()
+            bf.Dispose()
             cf = New Font("Arial", 42)
             bf = New Font("Arial", 74)
         End If
@@ -133,12 +135,10 @@ Public Class Rohr
         m.RotateAt(90, pivotpoint, Drawing2D.MatrixOrder.Append)
         g.Transform = m
 
+        ' This doubles the field in place, so later geometry reads Spaltmass * mf / 2 as the
+        ' full gap and the label prints Spaltmass / 2 to show the entered value.
+        Spaltmass = Spaltmass * 2
         If Spaltmass <> 0 And Nahtparameter(29) = False Then
-            ' This doubles the field in place, so later geometry reads Spaltmass * mf / 2 as the
-            ' full gap and the label prints Spaltmass / 2 to show the entered value. With a zero
-            ' gap or hidden dimensions this branch is skipped, and the later code uses the
-            ' undoubled value.
-            Spaltmass = Spaltmass * 2
             g.DrawLine(pn4, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + 5, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
             g.DrawLine(pn4, x0, y0 + mf * Dickemass1 / 2 + 5, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
             g.DrawLine(pn4, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
@@ -207,6 +207,7 @@ Public Class Rohr
             g.FillPolygon(fillbrush, mypoints)
             mypoints = {abpoint3, abpoint4, abpoint6, abpoint8}
             g.FillPolygon(fillbrush, mypoints)
+            fillbrush.Dispose()
 
             g.DrawLine(drwpn, abpoint1, abpoint2)
             g.DrawLine(drwpn, abpoint3, abpoint4)
@@ -327,6 +328,17 @@ Public Class Rohr
         m.Scale(1 / Nahtparameter(30), 1 / Nahtparameter(30))
         m.RotateAt(-1 * alf, pivotpoint, Drawing2D.MatrixOrder.Append)
         g.Transform = m
+        cf.Dispose()
+        bf.Dispose()
+        drwpn.Dispose()
+        pn2.Dispose()
+        pn3.Dispose()
+        pn4.Dispose()
+        pn5.Dispose()
+        pn6.Dispose()
+        cc.Dispose()
+        gp.Dispose()
+        m.Dispose()
 
         Return New Decimal() {y0, 400, 0, 0, 0, 0}
     End Function

@@ -58,6 +58,8 @@ Public Class Stumpfnaht
         ' String compared to Integer, so "1" selects the large fonts. Only the fonts change; every
         ' offset below stays the same.
         If Nahtparameter(24) = 1 Then
+            unmbfont.Dispose()
+            nummerfont.Dispose()
             unmbfont = New Font("Arial", 42)
             nummerfont = New Font("Arial", 74)
         End If
@@ -388,7 +390,7 @@ Public Class Stumpfnaht
             g.DrawString(rad1o, unmbfont, textfarbe, CSng(x0 - (Spaltmass * mf) / 2 - Cos(deg2rad(45)) * rad1o * mf), CSng(y0 - (Dickemass1 * mf) / 2 + nm1 * mf - st1 * mf / 2 - 10 - (rad1o * mf) * Sin(deg2rad(45))))
         End If
         ' Lower radius label, drawn only for DU.
-        If rad1o > 0 And Nahtart1 = "DU" And Nahtparameter(29) = False Then
+        If rad1u > 0 And Nahtart1 = "DU" And Nahtparameter(29) = False Then
             g.DrawLine(pduenn2, CInt(x0 - Spaltmass / 2 * mf - Cos(deg2rad(45)) * rad1u * mf), CInt(y0 + Dickemass1 / 2 * mf - Dickemass1 * mf + nm1 * mf + st1 * mf / 2 + rad1u * mf - (rad1u * mf) * Sin(deg2rad(45))), CSng(x0 - Spaltmass / 2 * mf), CSng(y0 + Dickemass1 / 2 * mf - Dickemass1 * mf + nm1 * mf + st1 * mf / 2 + rad1u * mf))
             g.DrawString(rad1u, unmbfont, textfarbe, CSng(x0 - (Spaltmass * mf) / 2 - Cos(deg2rad(45)) * rad1u * mf), CSng(y0 + Dickemass1 / 2 * mf - Dickemass1 * mf + nm1 * mf + st1 * mf / 2 + 5 + (rad1u * mf) * Sin(deg2rad(45))))
         End If
@@ -399,7 +401,7 @@ Public Class Stumpfnaht
             g.DrawString(rad2o, unmbfont, textfarbe, CSng(x0 + (Spaltmass * mf) / 2 + Cos(deg2rad(45)) * rad2o * mf - 5), CSng(y0 + dymass * mf - (Dickemass2 * mf) / 2 + nm2 * mf - st2 * mf / 2 - 10 - (rad2o * mf) * Sin(deg2rad(45))))
         End If
         ' Plate 2 lower radius label, drawn only for DU.
-        If rad2o > 0 And Nahtart2 = "DU" And (Nahtparameter(29) = False) Then
+        If rad2u > 0 And Nahtart2 = "DU" And (Nahtparameter(29) = False) Then
             ' von der Stegoberkante zur Grundkante
             g.DrawLine(pduenn2, CInt(x0 + Spaltmass / 2 * mf + Cos(deg2rad(45)) * rad2u * mf), CInt(y0 + dymass * mf + Dickemass2 / 2 * mf - Dickemass2 * mf + nm2 * mf + st2 * mf / 2 + rad2u * mf - (rad2u * mf) * Sin(deg2rad(45))), CSng(x0 + Spaltmass / 2 * mf), CSng(y0 + dymass * mf + Dickemass2 / 2 * mf - Dickemass2 * mf + nm2 * mf + st2 * mf / 2 + rad2u * mf))
             g.DrawString(rad2u, unmbfont, textfarbe, CSng(x0 + (Spaltmass * mf) / 2 + Cos(deg2rad(45)) * rad2u * mf - 5), CSng(y0 + dymass * mf + Dickemass2 / 2 * mf - Dickemass2 * mf + nm2 * mf + st2 * mf / 2 + 5 + (rad2u * mf) * Sin(deg2rad(45))))
@@ -552,6 +554,17 @@ Public Class Stumpfnaht
         ' transform, not with whatever the caller had set before this call.
         matrix.RotateAt(-1 * alf, rotationpoint, Drawing2D.MatrixOrder.Append)
         g.Transform = matrix
+        unmbfont.Dispose()
+        nummerfont.Dispose()
+        p.Dispose()
+        pduenn.Dispose()
+        pduenn2.Dispose()
+        pdoll.Dispose()
+        pZugabe.Dispose()
+        pMitte.Dispose()
+        C_Arrow.Dispose()
+        P_Arrow.Dispose()
+        matrix.Dispose()
         ' Six entries; only 0 and 1 are set, the rest stay 0. The heights are in unscaled,
         ' unrotated coordinates, because they use x0, y0 and mf but not index 30 or alf.
         Dim Beschriftungshoehe(5) As Decimal
