@@ -76,6 +76,30 @@ Public Class ImportDrawing1xTests
         End Try
     End Sub
 
+    ' Hiding the dimensions (WB) must not move the plates: every dark pixel of the WB bitmap is
+    ' dark in the JD bitmap too. Spalt=1 at Zoom=8 puts plate 2 8 units from x0 in both.
+    <Theory>
+    <InlineData("Kehlnaht")>
+    <InlineData("Rohr")>
+    Public Sub Load_GapIsDrawnAlikeWithAndWithoutDimensions(nahtart As String)
+        Dim pfad As String = AlteDatei(nahtart)
+        Try
+            Dim import As New ImportDrawing1x
+            import.Load(pfad)
+            Dim jd As Bitmap = Zeichne(import, False)
+            Dim wb As Bitmap = Zeichne(import, True)
+            Dim nurInWB As Integer = 0
+            For x As Integer = 0 To 599
+                For y As Integer = 0 To 449
+                    If Zaehle(wb, x, y, x, y, False) > Zaehle(jd, x, y, x, y, False) Then nurInWB += 1
+                Next
+            Next
+            Assert.Equal(0, nurInWB)
+        Finally
+            File.Delete(pfad)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Load_FileWithoutNeededElement_ThrowsNullReference()
         Dim pfad As String = AlteDatei("Bördelnaht", "Nahtart")
