@@ -71,14 +71,14 @@ Public Class Rohr
         dxmass = Nahtparameter(33)
         I_Art = Nahtparameter(34)
 
-        Dim cf As New Font("Arial", 10)
-        Dim bf As New Font("Arial", 18)
+        Dim textfont As New Font("Arial", 10)
+        Dim nahtbeizifferfont As New Font("Arial", 18)
         ' An index 24 value of 1 switches both fonts to the larger sizes.
         If Nahtparameter(24) = 1 Then
-            cf.Dispose()
-            bf.Dispose()
-            cf = New Font("Arial", 42)
-            bf = New Font("Arial", 74)
+            textfont.Dispose()
+            nahtbeizifferfont.Dispose()
+            textfont = New Font("Arial", 42)
+            nahtbeizifferfont = New Font("Arial", 74)
         End If
 
         centerformat.Alignment = StringAlignment.Center
@@ -90,16 +90,16 @@ Public Class Rohr
 
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         Dim drwpn As New Pen(Color.Black, 2)
-        Dim pn2 As New Pen(Color.Black, 1)
-        Dim pn3 As New Pen(Color.Black, 1)
-        Dim pn4 As New Pen(Color.Black, 1)
-        Dim pn5 As New Pen(Color.Red, 0.5)
-        pn5.DashPattern = {1, 3}
-        Dim pn6 As New Pen(Color.Black, 1)
-        pn6.DashPattern = {10, 2, 3, 2}
-        ' The arrowhead has its tip at the line end, a base 8 units back and a width of 6. pn2
-        ' carries it at both ends and pn3 only at its start, so pn3 lines are drawn outward from
-        ' the point the arrow must touch.
+        Dim Masspen As New Pen(Color.Black, 1)
+        Dim Hilfspen As New Pen(Color.Black, 1)
+        Dim Skizzenpen As New Pen(Color.Black, 1)
+        Dim Formatpen As New Pen(Color.Red, 0.5)
+        Formatpen.DashPattern = {1, 3}
+        Dim Verdeckt As New Pen(Color.Black, 1)
+        Verdeckt.DashPattern = {10, 2, 3, 2}
+        ' The arrowhead has its tip at the line end, a base 8 units back and a width of 6.
+        ' Masspen carries it at both ends and Hilfspen only at its start, so Hilfspen lines are
+        ' drawn outward from the point the arrow must touch.
         Dim apoint() As Point = {New Point(0, 0), New Point(-3, -8), New Point(3, -8), New Point(0, 0)}
         Dim gp As New Drawing2D.GraphicsPath
         gp.AddLines(apoint)
@@ -107,9 +107,9 @@ Public Class Rohr
         cc.BaseInset = 0
         cc.WidthScale = 1
         cc.StrokeJoin = Drawing2D.LineJoin.Miter
-        pn2.CustomEndCap = cc
-        pn2.CustomStartCap = cc
-        pn3.CustomStartCap = cc
+        Masspen.CustomEndCap = cc
+        Masspen.CustomStartCap = cc
+        Hilfspen.CustomStartCap = cc
 
         ' The scale is applied before the rotation, so the pivot must be in scaled coordinates;
         ' multiplying by index 30 puts it at the unscaled point (x0, y0).
@@ -123,12 +123,12 @@ Public Class Rohr
         ' The fixed offsets (150, 300, 130) are not multiplied by mf, so the plate length and
         ' label positions stay constant while the thickness scales.
         g.DrawRectangle(drwpn, x0 - 150, y0, 300, Dickemass2 * mf)
-        g.DrawString(1, bf, textfarbe, x0 - 90, y0 + Dickemass2 * mf / 2, centerformat)
+        g.DrawString(1, nahtbeizifferfont, textfarbe, x0 - 90, y0 + Dickemass2 * mf / 2, centerformat)
         ' Index 29 is converted to Boolean; only a value that converts to False shows the
         ' dimension lines.
         If Nahtparameter(29) = False Then
-            g.DrawLine(pn2, x0 + 130, y0, x0 + 130, y0 + Dickemass2 * mf)
-            g.DrawString(Dickemass2, cf, textfarbe, x0 + 130, y0 + Dickemass2 * mf / 2, leftformat)
+            g.DrawLine(Masspen, x0 + 130, y0, x0 + 130, y0 + Dickemass2 * mf)
+            g.DrawString(Dickemass2, textfont, textfarbe, x0 + 130, y0 + Dickemass2 * mf / 2, leftformat)
         End If
 
         ' Appended rotations accumulate, and later steps undo them in reverse order.
@@ -139,13 +139,13 @@ Public Class Rohr
         ' full gap and the label prints Spaltmass / 2 to show the entered value.
         Spaltmass = Spaltmass * 2
         If Spaltmass <> 0 And Nahtparameter(29) = False Then
-            g.DrawLine(pn4, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + 5, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
-            g.DrawLine(pn4, x0, y0 + mf * Dickemass1 / 2 + 5, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
-            g.DrawLine(pn4, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
+            g.DrawLine(Skizzenpen, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + 5, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
+            g.DrawLine(Skizzenpen, x0, y0 + mf * Dickemass1 / 2 + 5, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 40)
+            g.DrawLine(Skizzenpen, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
             ' The arrows sit outside the extension lines, pointing in at the gap.
-            g.DrawLine(pn3, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0 - Spaltmass * mf / 2 - 10, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
-            g.DrawLine(pn3, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0 + 20, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
-            g.DrawString(Spaltmass / 2, cf, textfarbe, x0 + 10, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, topformat)
+            g.DrawLine(Hilfspen, x0 - Spaltmass * mf / 2, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0 - Spaltmass * mf / 2 - 10, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
+            g.DrawLine(Hilfspen, x0, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, x0 + 20, y0 + mf * Dickemass1 / 2 + dymass * mf + 37)
+            g.DrawString(Spaltmass / 2, textfont, textfarbe, x0 + 10, y0 + mf * Dickemass1 / 2 + dymass * mf + 37, topformat)
         End If
 
         ' The later RotateAt(-(90 - Winkel)) and RotateAt(-90) undo this step and the previous
@@ -167,7 +167,7 @@ Public Class Rohr
 
         If Nahtart1 <> "" Then
             'Schrägen Zeichnen
-            g.DrawLine(pn6, x0 - 150, y0, x0 + Spaltmass + 150, y0)
+            g.DrawLine(Verdeckt, x0 - 150, y0, x0 + Spaltmass + 150, y0)
 
             Dim abpoint1 As New Point(x0 - 150, y0 - Dickemass1 / 2 * mf)
             Dim abpoint2 As Point
@@ -216,20 +216,20 @@ Public Class Rohr
             g.DrawLine(drwpn, abpoint10, abpoint4)
 
             If Nahtparameter(29) = False Then
-                g.DrawLine(pn2, x0 - 130, y0 - Dickemass1 / 2 * mf, x0 - 130, y0 + Dickemass1 / 2 * mf)
-                g.DrawString(Dickemass1, cf, textfarbe, x0 - 130, y0, leftformat)
+                g.DrawLine(Masspen, x0 - 130, y0 - Dickemass1 / 2 * mf, x0 - 130, y0 + Dickemass1 / 2 * mf)
+                g.DrawString(Dickemass1, textfont, textfarbe, x0 - 130, y0, leftformat)
             End If
 
-            g.DrawString(2, bf, textfarbe, x0 - 150, y0, centerformat)
+            g.DrawString(2, nahtbeizifferfont, textfarbe, x0 - 150, y0, centerformat)
         End If
 
-        g.DrawLine(pn4, x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka, x0 - Spaltmass * mf / 2 - hypo, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka)
-        g.DrawLine(pn4, x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka, x0 - Spaltmass * mf / 2 + hypo, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka)
+        g.DrawLine(Skizzenpen, x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka, x0 - Spaltmass * mf / 2 - hypo, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka)
+        g.DrawLine(Skizzenpen, x0 - 150, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka, x0 - Spaltmass * mf / 2 + hypo, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka)
 
         'Nahtbreite eintragen
         If st1 <> 0 And Nahtart1 <> "" And Nahtparameter(29) = False Then
-            g.DrawLine(pn2, x0 - Spaltmass * mf / 2 - 47, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka, x0 - Spaltmass * mf / 2 - 47, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka)
-            g.DrawString(st1, cf, textfarbe, x0 - Spaltmass * mf / 2 - 45, y0 - Dickemass1 / 2 * mf + nm1 * mf, leftformat)
+            g.DrawLine(Masspen, x0 - Spaltmass * mf / 2 - 47, y0 - Dickemass1 / 2 * mf + nm1 * mf - anka, x0 - Spaltmass * mf / 2 - 47, y0 - Dickemass1 / 2 * mf + nm1 * mf + anka)
+            g.DrawString(st1, textfont, textfarbe, x0 - Spaltmass * mf / 2 - 45, y0 - Dickemass1 / 2 * mf + nm1 * mf, leftformat)
         End If
 
         'Gradzahl eintragen
@@ -243,18 +243,18 @@ Public Class Rohr
             ' reaches 50 above the top surface, just short of where the vertical extension line
             ' ends. The start angle 270 points straight up, and the negative sweep turns by a1
             ' toward the bevel.
-            g.DrawArc(pn4, x0 - Spaltmass * mf / 2 - hypo - tankl - 50 - aconhoehe, y0 - Dickemass1 / 2 * mf - 50, 2 * aconhoehe + 100, 2 * aconhoehe + 100, 270, -a1)
-            g.DrawLine(pn4, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 10, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 50 - 3)
+            g.DrawArc(Skizzenpen, x0 - Spaltmass * mf / 2 - hypo - tankl - 50 - aconhoehe, y0 - Dickemass1 / 2 * mf - 50, 2 * aconhoehe + 100, 2 * aconhoehe + 100, 270, -a1)
+            g.DrawLine(Skizzenpen, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 10, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 50 - 3)
             aconhoehe = Math.Tan(deg2rad(a1)) * (nm1 * mf - 10 - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1)))
-            g.DrawLine(pn3, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 50, x0 - Spaltmass * mf / 2 - hypo - tankl - 2, y0 - Dickemass1 / 2 * mf - 50)
+            g.DrawLine(Hilfspen, x0 - Spaltmass * mf / 2 - hypo - tankl, y0 - Dickemass1 / 2 * mf - 50, x0 - Spaltmass * mf / 2 - hypo - tankl - 2, y0 - Dickemass1 / 2 * mf - 50)
             Dim aconhoehe2 As Decimal = Math.Tan(deg2rad(a1)) * (nm1 * mf + 50 + 3 - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1)))
 
             Dim aconhoehe3 As Decimal = Math.Tan(deg2rad(a1)) * (nm1 * mf + 10 - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1)))
-            g.DrawLine(pn4, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe3), y0 - Dickemass1 / 2 * mf - 10, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 53) * Math.Cos(deg2rad(a1))))
+            g.DrawLine(Skizzenpen, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe3), y0 - Dickemass1 / 2 * mf - 10, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 53) * Math.Cos(deg2rad(a1))))
             aconhoehe2 = Math.Tan(deg2rad(a1)) * (nm1 * mf + 50 - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1)))
-            g.DrawLine(pn3, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 50) * Math.Cos(deg2rad(a1))), CInt(x0 - hypo + 8 * Math.Cos(deg2rad(a1)) - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - 8 * Math.Sin(deg2rad(a1)) - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 50) * Math.Cos(deg2rad(a1))))
+            g.DrawLine(Hilfspen, CInt(x0 - hypo - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 50) * Math.Cos(deg2rad(a1))), CInt(x0 - hypo + 8 * Math.Cos(deg2rad(a1)) - Spaltmass * mf / 2 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1))), CInt(y0 - 8 * Math.Sin(deg2rad(a1)) - Dickemass1 * mf / 2 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1))) + 50) * Math.Cos(deg2rad(a1))))
             aconhoehe2 = Math.Tan(deg2rad(a1 / 2)) * (nm1 * mf + 50 - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1 / 2)))
-            g.DrawString(a1 & " °", cf, textfarbe, CInt(x0 - hypo - Spaltmass * mf / 2 - 10 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1 / 2))), CInt(y0 - Dickemass1 * mf / 2 - 13 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1 / 2))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1 / 2))) + 53) * Math.Cos(deg2rad(a1 / 2))))
+            g.DrawString(a1 & " °", textfont, textfarbe, CInt(x0 - hypo - Spaltmass * mf / 2 - 10 - tankl - aconhoehe2 * Math.Cos(deg2rad(a1 / 2))), CInt(y0 - Dickemass1 * mf / 2 - 13 + (nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1 / 2))) - ((nm1 * mf - (st1 * mf / 2) - rad1o * mf + rad1o * mf * Math.Sin(deg2rad(a1 / 2))) + 53) * Math.Cos(deg2rad(a1 / 2))))
         End If
 
         If b1 > 0 And (Nahtart1 = "DU" Or Nahtart1 = "X") And Nahtparameter(29) = False Then
@@ -264,18 +264,18 @@ Public Class Rohr
             Dim aconhoehe As Decimal = Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))
             ' This mirrors the top angle: it starts at 90 (straight down) and sweeps b1 toward the
             ' same side on screen.
-            g.DrawArc(pn4, x0 + hypo - Spaltmass * mf / 2 - tankl - 50 - aconhoehe, y0 + Dickemass1 * mf / 2 - 50 - 2 * aconhoehe, 2 * aconhoehe + 100, 2 * aconhoehe + 100, 90, b1)
-            g.DrawLine(pn4, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 10, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 50 + 3)
+            g.DrawArc(Skizzenpen, x0 + hypo - Spaltmass * mf / 2 - tankl - 50 - aconhoehe, y0 + Dickemass1 * mf / 2 - 50 - 2 * aconhoehe, 2 * aconhoehe + 100, 2 * aconhoehe + 100, 90, b1)
+            g.DrawLine(Skizzenpen, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 10, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 50 + 3)
             Dim aconhoehe2 As Decimal = Math.Tan(deg2rad(b1)) * (Dickemass1 * mf - nm1 * mf - 10 - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1)))
 
-            g.DrawLine(pn3, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 50, x0 + hypo - Spaltmass * mf / 2 - tankl - 2, y0 + Dickemass1 / 2 * mf + 50)
+            g.DrawLine(Hilfspen, x0 + hypo - Spaltmass * mf / 2 - tankl, y0 + Dickemass1 / 2 * mf + 50, x0 + hypo - Spaltmass * mf / 2 - tankl - 2, y0 + Dickemass1 / 2 * mf + 50)
             Dim aconhoehe3 As Decimal = Math.Tan(deg2rad(b1)) * (Dickemass1 * mf - nm1 * mf + 50 + 3 - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1)))
             Dim aconhoehe4 As Decimal = Math.Tan(deg2rad(b1)) * (Dickemass1 * mf - nm1 * mf + 10 - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1)))
-            g.DrawLine(pn4, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe4), y0 + Dickemass1 / 2 * mf + 10, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 53) * Math.Cos(deg2rad(b1))))
+            g.DrawLine(Skizzenpen, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe4), y0 + Dickemass1 / 2 * mf + 10, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 53) * Math.Cos(deg2rad(b1))))
             aconhoehe3 = Math.Tan(deg2rad(b1)) * (Dickemass1 * mf - nm1 * mf + 50 - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1)))
-            g.DrawLine(pn3, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 50) * Math.Cos(deg2rad(b1))), CInt(x0 + hypo + 8 * Math.Cos(deg2rad(b1)) - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + 8 * Math.Sin(deg2rad(b1)) + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 50) * Math.Cos(deg2rad(b1))))
+            g.DrawLine(Hilfspen, CInt(x0 + hypo - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 50) * Math.Cos(deg2rad(b1))), CInt(x0 + hypo + 8 * Math.Cos(deg2rad(b1)) - Spaltmass * mf / 2 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1))), CInt(y0 + 8 * Math.Sin(deg2rad(b1)) + Dickemass1 * mf / 2 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1))) + 50) * Math.Cos(deg2rad(b1))))
             aconhoehe3 = Math.Tan(deg2rad(b1 / 2)) * (nm1 * mf + 50 - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1 / 2)))
-            g.DrawString(b1 & " °", cf, textfarbe, CInt(x0 + hypo - Spaltmass * mf / 2 - 10 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1 / 2))), CInt(y0 + Dickemass1 * mf / 2 - 20 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1 / 2))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1 / 2))) + 53) * Math.Cos(deg2rad(b1 / 2))))
+            g.DrawString(b1 & " °", textfont, textfarbe, CInt(x0 + hypo - Spaltmass * mf / 2 - 10 - tankl - aconhoehe3 * Math.Cos(deg2rad(b1 / 2))), CInt(y0 + Dickemass1 * mf / 2 - 20 - (Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1 / 2))) + ((Dickemass1 * mf - nm1 * mf - (st1 * mf / 2) - rad1u * mf + rad1u * mf * Math.Sin(deg2rad(b1 / 2))) + 53) * Math.Cos(deg2rad(b1 / 2))))
         End If
 
         If Winkel < 90 And Nahtart1 = "I" Then
@@ -305,21 +305,21 @@ Public Class Rohr
         m.RotateAt(-90, pivotpoint, Drawing2D.MatrixOrder.Append)
         g.Transform = m
         If dymass <> 0 And Nahtparameter(29) = False Then
-            g.DrawLine(pn6, x0 - 20, y0 + dymass * mf, x0 + Spaltmass * mf / 2 + 150, y0 + dymass * mf)
-            g.DrawLine(pn4, x0 + Spaltmass * mf / 2 + 75, y0, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf)
-            g.DrawLine(pn3, x0 + Spaltmass * mf / 2 + 75, y0, x0 + Spaltmass * mf / 2 + 75, y0 - 20)
-            g.DrawLine(pn3, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf + 20)
-            g.DrawString(dymass, cf, textfarbe, x0 + Spaltmass * mf / 2 + 75, y0 - 10, topformat)
+            g.DrawLine(Verdeckt, x0 - 20, y0 + dymass * mf, x0 + Spaltmass * mf / 2 + 150, y0 + dymass * mf)
+            g.DrawLine(Skizzenpen, x0 + Spaltmass * mf / 2 + 75, y0, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf)
+            g.DrawLine(Hilfspen, x0 + Spaltmass * mf / 2 + 75, y0, x0 + Spaltmass * mf / 2 + 75, y0 - 20)
+            g.DrawLine(Hilfspen, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf, x0 + Spaltmass * mf / 2 + 75, y0 + dymass * mf + 20)
+            g.DrawString(dymass, textfont, textfarbe, x0 + Spaltmass * mf / 2 + 75, y0 - 10, topformat)
         End If
 
 
         ' The arc runs from -Winkel to 0 degrees on screen, with radius 100 about (x0, y0).
-        g.DrawArc(pn4, x0 - 100, y0 - 100, 200, 200, 360 - Winkel, Winkel)
+        g.DrawArc(Skizzenpen, x0 - 100, y0 - 100, 200, 200, 360 - Winkel, Winkel)
         ' This 1-unit segment only places an arrowhead at the start of the arc; the next line does
         ' the same at the far end, drawn along the tangent.
-        g.DrawLine(pn3, x0 + 100, y0, x0 + 100, y0 - 1)
-        g.DrawLine(pn3, CSng(x0 + 100 * Math.Cos(deg2rad(Winkel))), CSng(y0 - 100 * Math.Sin(deg2rad(Winkel))), CSng(x0 + 100 * Math.Cos(deg2rad(Winkel)) + 5 * Math.Sin(deg2rad(Winkel))), CSng(y0 - 100 * Math.Sin(deg2rad(Winkel)) + 5 * Math.Cos(deg2rad(Winkel))))
-        g.DrawString(Winkel & "°", cf, textfarbe, x0 + 100 * Math.Cos(deg2rad(Winkel / 2)), y0 - 100 * Math.Sin(deg2rad(Winkel / 2)), topformat)
+        g.DrawLine(Hilfspen, x0 + 100, y0, x0 + 100, y0 - 1)
+        g.DrawLine(Hilfspen, CSng(x0 + 100 * Math.Cos(deg2rad(Winkel))), CSng(y0 - 100 * Math.Sin(deg2rad(Winkel))), CSng(x0 + 100 * Math.Cos(deg2rad(Winkel)) + 5 * Math.Sin(deg2rad(Winkel))), CSng(y0 - 100 * Math.Sin(deg2rad(Winkel)) + 5 * Math.Cos(deg2rad(Winkel))))
+        g.DrawString(Winkel & "°", textfont, textfarbe, x0 + 100 * Math.Cos(deg2rad(Winkel / 2)), y0 - 100 * Math.Sin(deg2rad(Winkel / 2)), topformat)
 
 
         ' Scale prepends by default, so 1/s cancels the scale applied first. The rotations so far
@@ -328,14 +328,14 @@ Public Class Rohr
         m.Scale(1 / Nahtparameter(30), 1 / Nahtparameter(30))
         m.RotateAt(-1 * alf, pivotpoint, Drawing2D.MatrixOrder.Append)
         g.Transform = m
-        cf.Dispose()
-        bf.Dispose()
+        textfont.Dispose()
+        nahtbeizifferfont.Dispose()
         drwpn.Dispose()
-        pn2.Dispose()
-        pn3.Dispose()
-        pn4.Dispose()
-        pn5.Dispose()
-        pn6.Dispose()
+        Masspen.Dispose()
+        Hilfspen.Dispose()
+        Skizzenpen.Dispose()
+        Formatpen.Dispose()
+        Verdeckt.Dispose()
         cc.Dispose()
         gp.Dispose()
         m.Dispose()
