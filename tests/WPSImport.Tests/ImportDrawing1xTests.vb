@@ -71,23 +71,8 @@ Public Class ImportDrawing1xTests
             ' The bead passes canvas point (200, 150), i.e. pixel (300, 225), only if the seam
             ' routine left the transform as it found it.
             Assert.True(Zaehle(wb, 297, 222, 303, 228, True) > 0, "no bead at its place")
-        Finally
-            File.Delete(pfad)
-        End Try
-    End Sub
-
-    ' Hiding the dimensions (WB) must not move the plates: every dark pixel of the WB bitmap is
-    ' dark in the JD bitmap too. Spalt=1 at Zoom=8 puts plate 2 8 units from x0 in both.
-    <Theory>
-    <InlineData("Kehlnaht")>
-    <InlineData("Rohr")>
-    Public Sub Load_GapIsDrawnAlikeWithAndWithoutDimensions(nahtart As String)
-        Dim pfad As String = AlteDatei(nahtart)
-        Try
-            Dim import As New ImportDrawing1x
-            import.Load(pfad)
-            Dim jd As Bitmap = Zeichne(import, False)
-            Dim wb As Bitmap = Zeichne(import, True)
+            ' Hiding the dimensions must not move the plates: no pixel is dark in WB alone. With
+            ' Spalt=1 at Zoom=8 the fillet and pipe gaps put plate 2 8 units from x0 in both.
             Dim nurInWB As Integer = 0
             For x As Integer = 0 To 599
                 For y As Integer = 0 To 449
