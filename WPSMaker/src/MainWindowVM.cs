@@ -184,14 +184,12 @@ namespace WPSMaker
         {
             try
             {
-                // Any exception from printing ends the process with exit code 1 after the message.
-                // Unsaved changes are not offered for saving on that path.
+                // A printing error, such as no printer installed, is shown and the document stays open.
                 this.wpsDocumentBuilder.PrintPages(WpsDocumentVM.FilePath);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                ErrorHandling.DisplayErrorMessage("Sorry, an internal problem was detected. Check your installation of WPS Maker. To prevent further errors, WPS Maker is closing now.", null, false);
-                Environment.Exit(1);
+                ErrorHandling.DisplayErrorMessage("ui.SorryThereWasAnError", ex, true);
             }
         }
 

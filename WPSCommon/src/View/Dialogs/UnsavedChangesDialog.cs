@@ -14,6 +14,7 @@ namespace WPSCommon.View.Dialogs
             var name = Path.GetFileName ( filename );
 
             dialog = new UniformMessageDialog ( "YouHaveUnsavedChangesFormatString", "WPSMaker", null, true, "Save", "DontSave", "Cancel" );
+            dialog.Text.Text = string.Format ( dialog.Text.Text, name );
         }
 
         public UnsavedChangesDialogResult Result { get; private set; }
